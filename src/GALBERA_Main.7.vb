@@ -608,7 +608,7 @@ CleanUp:
         moMapquest = New YahooMap
         Dim olExists As Boolean = _
             moMapquest.RequestNewMapASync(Me.txtLongitude.Text, Me.txtLatitude.Text, _
-                Me.moOptions.pnMapZoomLevel, Me.moOptions.pnMapWidth, Me.moOptions.pnMapHeight)
+                CStr(Me.moOptions.pnMapZoomLevel), CStr(Me.moOptions.pnMapWidth), CStr(Me.moOptions.pnMapHeight))
         If olExists = False AndAlso Me.moInvoker IsNot Nothing Then
             Me.moInvoker.Invoke(AddressOf Me.AddDebug, Me, New UpdateDebug("Error refreshing map"))
         End If

@@ -23,7 +23,7 @@ Partial Public Class GALBERA_Main
         Else
             'create new map
             moMapquest = New YahooMap()
-            Dim lbMapRetrieved As Boolean = moMapquest.RequestNewMapASync("-84", "40", moOptions.pnMapZoomLevel, moOptions.pnMapWidth, moOptions.pnMapHeight)
+            Dim lbMapRetrieved As Boolean = moMapquest.RequestNewMapASync("-84", "40", CStr(moOptions.pnMapZoomLevel), CStr(moOptions.pnMapWidth), CStr(moOptions.pnMapHeight))
             If (lbMapRetrieved = False) Then
                 If moInvoker IsNot Nothing Then
                     moInvoker.Invoke(obUpdateDebugHandler, Me, New UpdateDebug("Error refreshing map"))
@@ -301,6 +301,17 @@ Partial Public Class GALBERA_Main
         eFormState_Running = 1
         eFormState_Stopping = 2
         eFormState_Restart = 3
+    End Enum
+
+    Public Enum eSpeedUnits As Integer
+        eSpeedUnits_MPH = 0
+        eSpeedUnits_KPH = 1
+        eSpeedUnits_Knots = 2
+    End Enum
+
+    Public Enum eAltitiudeUnits As Integer
+        eAltitiudeUnits_Metres = 0
+        eAltitiudeUnits_Feet = 1
     End Enum
 
 #End Region

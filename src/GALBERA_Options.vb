@@ -261,8 +261,8 @@ Public Class GALBERA_Options
     Public Function ConfigFile() As String
 
         ' The settings file is GALBERA.txt in the executable's directory. A backslash is added only
-        ' if the CodeBase directory lacks a trailing one.
-        Dim lsPath As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase)
+        ' if the assembly's directory lacks a trailing one.
+        Dim lsPath As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
         If (lsPath.Substring(lsPath.Length - 1, 1) <> "\") Then
             lsPath = lsPath & "\"
         End If

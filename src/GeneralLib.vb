@@ -256,7 +256,7 @@ Module GeneralLib
 
     Public Function AppPath() As String
         ' Ends with a backslash so callers can append a file name directly.
-        Dim lsPath As String = Path.GetDirectoryName(Assembly.GetExecutingAssembly().GetName().CodeBase)
+        Dim lsPath As String = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)
         If Not lsPath.EndsWith("\") Then lsPath &= "\"
         Return lsPath
     End Function

@@ -148,6 +148,18 @@ Module RS232Help
             io_cboBauds.SelectedIndex = 6
         End Sub
 
+        Public Shared Function GetIndexByValue(ByVal i_oList As IList, ByVal i_nValue As Long) As Integer
+            Dim oBuad As Buad
+            Dim i As Integer
+
+            For i = 0 To i_oList.Count - 1
+                oBuad = i_oList.Item(i)
+                If oBuad.value = i_nValue Then Return i
+            Next
+
+            Return -1
+        End Function
+
         Public Shared Sub SetIndexByValue(ByVal io_cboBaud As ComboBox, ByVal i_nValue As Long)
             io_cboBaud.SelectedIndex = GetIndexByValue(io_cboBaud.Items, i_nValue)
         End Sub

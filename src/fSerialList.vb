@@ -11,7 +11,7 @@ Partial Public Class fSerialList
     End Sub
 
     Private Sub fSerialList_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        GALBERA.SerialDetector.ListPortsOpenNetCF(lstPorts.Items)
+        SerialDetector.ListPortsOpenNetCF(lstPorts.Items)
     End Sub
 
     Public ReadOnly Property SelectedPort() As String
@@ -19,7 +19,7 @@ Partial Public Class fSerialList
             ' With no row selected this returns "COM1:", so callers get that value even after
             ' Cancel.
             If lstPorts.SelectedIndex >= 0 Then
-                Return CType(lstPorts.SelectedItem, GALBERA.SerialDetector.PortItem).Port
+                Return CType(lstPorts.SelectedItem, SerialDetector.PortItem).Port
             Else
                 Return "COM1:"
             End If
@@ -45,6 +45,6 @@ Partial Public Class fSerialList
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         ' The list is cleared before it is filled again, so a refresh starts from an empty list.
         lstPorts.Items.Clear()
-        GALBERA.SerialDetector.ListPortsOpenNetCF(lstPorts.Items)
+        SerialDetector.ListPortsOpenNetCF(lstPorts.Items)
     End Sub
 End Class
