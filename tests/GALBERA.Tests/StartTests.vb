@@ -1,0 +1,60 @@
+''' <summary>
+''' Build issue jobs: start, Options, Help and About, Exit.
+''' </summary>
+Public Class StartTests
+
+    <Fact>
+    Public Sub StartsWithTitleAndDefaultViewFromSettings()
+        WriteSettings("DefaultView = 2")
+        Using loApp As New AppHost()
+            Assert.Equal("GALBERA v1.0", loApp.UI(Function() loApp.Form.Text))
+            Assert.True(loApp.UI(Function() loApp.Form.pnSatalite.Visible AndAlso loApp.Form.mnuSatalite.Checked))
+            Assert.False(loApp.UI(Function() loApp.Form.pnDebug.Visible))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OptionsOkAppliesCancelKeepsAndExitSaves()
+        WriteSettings("SpeedUnits = 0")
+        Using loApp As New AppHost()
+            Assert.Equal("Speed(mph):", loApp.UI(Function() loApp.Form.lblSpeed.Text))
+
+            loApp.Post(Sub() loApp.Form.mnuOptions.PerformClick())
+            Dim loOptions As fGALBERA_Options = loApp.Dialog(Of fGALBERA_Options)()
+            loApp.UI(Sub() loOptions.cboSpeedUnits.SelectedIndex = 1)
+            loApp.UI(Sub() loOptions.cmdCancel.PerformClick())
+            Assert.True(WaitFor(Function() loApp.UI(Function() Application.OpenForms.OfType(Of fGALBERA_Options)().Count()) = 0))
+            Assert.Equal("Speed(mph):", loApp.UI(Function() loApp.Form.lblSpeed.Text))
+
+            loApp.Post(Sub() loApp.Form.mnuOptions.PerformClick())
+            loOptions = loApp.Dialog(Of fGALBERA_Options)()
+            loApp.UI(Sub() loOptions.cboSpeedUnits.SelectedIndex = 2)
+            loApp.UI(Sub() loOptions.cmdOK.PerformClick())
+            Assert.True(loApp.WaitText(loApp.Form.lblSpeed, "Speed(knots):"))
+
+            loApp.UI(Sub() loApp.Form.NumericUpDown1.Value = 7)
+        End Using
+        Dim laLines() As String = File.ReadAllLines(SettingsFile)
+        Assert.Contains("SpeedUnits = 2", laLines)
+        Assert.Contains("ComPort = 7", laLines)
+    End Sub
+
+    <Fact>
+    Public Sub HelpAndAboutOpenAndClose()
+        WriteSettings()
+        Using loApp As New AppHost()
+            loApp.Post(Sub() loApp.Form.mnuShowHelp.PerformClick())
+            Dim loHelp As fGALBERA_Help = loApp.Dialog(Of fGALBERA_Help)()
+            Assert.Contains("F5", loApp.UI(Function() loHelp.lblKeys.Text))
+            loApp.UI(Sub() loHelp.cmdClose.PerformClick())
+
+            loApp.Post(Sub() loApp.Form.mnuAbout.PerformClick())
+            Dim loAbout As fAbout = loApp.Dialog(Of fAbout)()
+            Assert.Equal("Version: 1.0", loApp.UI(Function() loAbout.lblVersion.Text))
+            Assert.NotNull(loApp.UI(Function() loAbout.PictureBox1.Image))
+            loApp.UI(Sub() loAbout.cmdClose.PerformClick())
+            Assert.True(WaitFor(Function() loApp.UI(Function() Application.OpenForms.Count) = 1))
+        End Using
+    End Sub
+
+End Class
