@@ -127,7 +127,7 @@ Namespace OpenNETCF.IO.Serial.GPS
         Private mdVdop As Decimal
 
         Private meState As States = States.Closed
-        Private moSerial As System.IO.Ports.SerialPort
+        Private moSerial As SerialDevice
         Private moThread As System.Threading.Thread
         Private mbolStopping As Boolean
 
@@ -189,8 +189,8 @@ Namespace OpenNETCF.IO.Serial.GPS
         End Sub
 
         Public Sub SendGpsMessage(ByVal i_aMessage() As Byte)
-            Dim loSerial As System.IO.Ports.SerialPort = moSerial
-            If loSerial IsNot Nothing AndAlso loSerial.IsOpen Then loSerial.Write(i_aMessage, 0, i_aMessage.Length)
+            Dim loSerial As SerialDevice = moSerial
+            If loSerial IsNot Nothing Then loSerial.Write(i_aMessage)
         End Sub
 
         Private Sub SetState(ByVal i_eState As States)
@@ -199,7 +199,7 @@ Namespace OpenNETCF.IO.Serial.GPS
         End Sub
 
         Private Sub ClosePort()
-            Dim loSerial As System.IO.Ports.SerialPort = moSerial
+            Dim loSerial As SerialDevice = moSerial
             moSerial = Nothing
             If loSerial IsNot Nothing Then
                 Try
@@ -222,7 +222,7 @@ Namespace OpenNETCF.IO.Serial.GPS
 
             SetState(States.Opening)
             Try
-                moSerial = Port.OpenSerialPort(ComPort, New PortSettings With {.BaudRate = BaudRate, .ByteSize = ByteSize, .Parity = Parity, .StopBits = StopBits})
+                moSerial = New SerialDevice(ComPort, New PortSettings With {.BaudRate = BaudRate, .ByteSize = ByteSize, .Parity = Parity, .StopBits = StopBits})
             Catch ex As System.Exception
                 Fail(ex)
                 Return
@@ -231,7 +231,7 @@ Namespace OpenNETCF.IO.Serial.GPS
 
             Do Until mbolStopping
                 Try
-                    lnRead = moSerial.Read(laBuffer, 0, laBuffer.Length)
+                    lnRead = moSerial.Read(laBuffer)
                 Catch ex As System.TimeoutException
                     Continue Do
                 Catch ex As System.Exception

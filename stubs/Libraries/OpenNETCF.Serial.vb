@@ -113,6 +113,69 @@ Namespace OpenNETCF.IO.Serial
 
     End Class
 
+    ''' <summary>
+    ''' The receiver's line, as the GPS reads it. Mono's SerialPort sets the modem lines when it opens
+    ''' and fails on a pseudo-terminal, which has none; such a device (raw already, as socat makes it)
+    ''' is read and written through libc instead.
+    ''' </summary>
+    Friend Class SerialDevice
+
+        Private Structure PollFd
+            Public fd As Integer
+            Public events As Short
+            Public revents As Short
+        End Structure
+
+        Private Declare Function open Lib "libc" (ByVal path As String, ByVal flags As Integer) As Integer
+        Private Declare Function poll Lib "libc" (ByRef fds As PollFd, ByVal nfds As UInteger, ByVal timeout As Integer) As Integer
+        Private Declare Function read Lib "libc" (ByVal fd As Integer, ByVal buffer() As Byte, ByVal count As System.IntPtr) As System.IntPtr
+        Private Declare Function write Lib "libc" (ByVal fd As Integer, ByVal buffer() As Byte, ByVal count As System.IntPtr) As System.IntPtr
+        Private Declare Function close Lib "libc" (ByVal fd As Integer) As Integer
+
+        Private Const O_RDWR As Integer = 2
+        Private Const O_NOCTTY As Integer = &H100
+        Private Const POLLIN As Short = 1
+
+        Private moSerial As System.IO.Ports.SerialPort
+        Private mnTerminal As Integer = -1
+
+        Public Sub New(ByVal i_sPortName As String, ByVal i_oSettings As PortSettings)
+            Try
+                moSerial = Port.OpenSerialPort(i_sPortName, i_oSettings)
+            Catch ex As System.IO.IOException When System.IO.File.Exists(Port.DeviceName(i_sPortName))
+                mnTerminal = open(Port.DeviceName(i_sPortName), O_RDWR Or O_NOCTTY)
+                If mnTerminal < 0 Then Throw
+            End Try
+        End Sub
+
+        ''' <summary>
+        ''' Waits up to 200 ms for bytes; TimeoutException when none came.
+        ''' </summary>
+        Public Function Read(ByVal i_aBuffer() As Byte) As Integer
+            If moSerial IsNot Nothing Then Return moSerial.Read(i_aBuffer, 0, i_aBuffer.Length)
+            Dim loPoll As New PollFd With {.fd = mnTerminal, .events = POLLIN}
+            If poll(loPoll, 1, 200) = 0 Then Throw New System.TimeoutException()
+            Dim lnRead As Integer = read(mnTerminal, i_aBuffer, New System.IntPtr(i_aBuffer.Length)).ToInt32()
+            If lnRead <= 0 Then Throw New System.IO.IOException("The device was closed.")
+            Return lnRead
+        End Function
+
+        Public Sub Write(ByVal i_aBytes() As Byte)
+            If moSerial IsNot Nothing Then
+                moSerial.Write(i_aBytes, 0, i_aBytes.Length)
+            ElseIf mnTerminal >= 0 Then
+                write(mnTerminal, i_aBytes, New System.IntPtr(i_aBytes.Length))
+            End If
+        End Sub
+
+        Public Sub Close()
+            If moSerial IsNot Nothing Then moSerial.Close()
+            If mnTerminal >= 0 Then close(mnTerminal)
+            mnTerminal = -1
+        End Sub
+
+    End Class
+
 End Namespace
 
 ' Stand-in for the OpenNETCF registry classes (OpenNETCF.Win32), handing on to Microsoft.Win32.

@@ -1,5 +1,4 @@
 Imports System.Diagnostics
-Imports System.IO.Ports
 Imports System.Reflection
 Imports System.Threading
 
@@ -137,36 +136,56 @@ Public Class Receiver
     Implements IDisposable
 
     Private moSocat As Process
-    Private moPort As SerialPort
+    Private moOut As FileStream
+    Private moReceived As New Concurrent.BlockingCollection(Of Byte)
 
     Public Sub New(ByVal i_nPort As Integer)
         Dim lsApp As String = "/tmp/galbera-com" & i_nPort
         Dim lsDevice As String = "/tmp/galbera-gps" & i_nPort
+        File.Delete(lsApp)
+        File.Delete(lsDevice)
         moSocat = Process.Start("socat", "pty,raw,echo=0,link=" & lsApp & " pty,raw,echo=0,link=" & lsDevice)
         Assert.True(WaitFor(Function() File.Exists(lsApp) AndAlso File.Exists(lsDevice)))
         Environment.SetEnvironmentVariable("COM" & i_nPort, lsApp)
-        moPort = New SerialPort(lsDevice, 4800)
-        moPort.ReadTimeout = 100
-        moPort.Open()
+        ' A pseudo-terminal has no modem lines, which Mono's SerialPort needs: it is used as a file.
+        moOut = New FileStream(lsDevice, FileMode.Open, FileAccess.Write, FileShare.ReadWrite, 1)
+        Dim loIn As New FileStream(lsDevice, FileMode.Open, FileAccess.Read, FileShare.ReadWrite, 1)
+        Dim loReader As New Thread(Sub()
+                                       Try
+                                           Dim lnByte As Integer = loIn.ReadByte()
+                                           Do While lnByte >= 0
+                                               moReceived.Add(CByte(lnByte))
+                                               lnByte = loIn.ReadByte()
+                                           Loop
+                                       Catch ex As Exception
+                                       End Try
+                                   End Sub)
+        loReader.IsBackground = True
+        loReader.Start()
     End Sub
 
     ''' <summary>
     ''' Sends "$BODY*hh" with its checksum.
     ''' </summary>
     Public Sub Send(ByVal i_sBody As String)
+        SendRaw("$" & i_sBody & "*" & Checksum(i_sBody) & vbCrLf)
+    End Sub
+
+    Public Shared Function Checksum(ByVal i_sBody As String) As String
         Dim lnSum As Integer = 0
         For Each lcChar As Char In i_sBody
             lnSum = lnSum Xor AscW(lcChar)
         Next
-        SendRaw("$" & i_sBody & "*" & lnSum.ToString("X2") & vbCrLf)
-    End Sub
+        Return lnSum.ToString("X2")
+    End Function
 
     Public Sub SendRaw(ByVal i_sText As String)
         SendBytes(Text.Encoding.ASCII.GetBytes(i_sText))
     End Sub
 
     Public Sub SendBytes(ByVal i_aBytes() As Byte)
-        moPort.Write(i_aBytes, 0, i_aBytes.Length)
+        moOut.Write(i_aBytes, 0, i_aBytes.Length)
+        moOut.Flush()
     End Sub
 
     Public Shared Function ToNmea(ByVal i_dDegrees As Double, ByVal i_bolLatitude As Boolean) As String
@@ -196,18 +215,16 @@ Public Class Receiver
     ''' </summary>
     Public Function Received(Optional ByVal i_nMilliseconds As Integer = 1500) As Byte()
         Dim loBytes As New List(Of Byte)
+        Dim lbyByte As Byte
         Dim ldEnd As Date = Now.AddMilliseconds(i_nMilliseconds)
-        Do While Now < ldEnd
-            Try
-                loBytes.Add(CByte(moPort.ReadByte()))
-            Catch ex As TimeoutException
-            End Try
+        Do While moReceived.TryTake(lbyByte, CInt(Math.Max(0, (ldEnd - Now).TotalMilliseconds)))
+            loBytes.Add(lbyByte)
         Loop
         Return loBytes.ToArray()
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        moPort.Close()
+        moOut.Close()
         If Not moSocat.HasExited Then moSocat.Kill()
         moSocat.WaitForExit()
     End Sub
