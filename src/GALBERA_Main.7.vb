@@ -560,7 +560,7 @@ CleanUp:
         Dim oMap As UpdateMap
         oMap = CType(map, UpdateMap)
         Try
-            omapBMP = New Bitmap(oMap.psMapLoc)
+            omapBMP = New Bitmap(New IO.MemoryStream(IO.File.ReadAllBytes(oMap.psMapLoc)))
         Catch ex As Exception
             Exit Sub
         End Try

@@ -1,0 +1,230 @@
+Imports System.Diagnostics
+Imports System.Drawing
+Imports System.Threading
+
+''' <summary>
+''' The map service stand-in, started once: the program reaches it through http_proxy, which Mono
+''' reads at the first web request.
+''' </summary>
+Public Module MapService
+
+    Private moServer As MapServer
+
+    Public Function Server() As MapServer
+        If moServer Is Nothing Then
+            moServer = New MapServer()
+            moServer.Start()
+            Environment.SetEnvironmentVariable("http_proxy", "http://127.0.0.1:" & moServer.Port)
+        End If
+        moServer.pnDelay = 0
+        Return moServer
+    End Function
+
+End Module
+
+''' <summary>
+''' Map jobs: refresh, abort, zoom, pan, auto map, and the map view's menu and keys.
+''' </summary>
+Public Class MapTests
+
+    Private Shared Function StartGps(ByVal i_oApp As AppHost) As Boolean
+        i_oApp.UI(Sub() i_oApp.Form.cmdGPSStartStop.PerformClick())
+        Return i_oApp.WaitLog("GpsCommState:Running")
+    End Function
+
+    ''' <summary>
+    ''' The loaded map, as PNG bytes, to compare one map with another.
+    ''' </summary>
+    Private Shared Function MapBytes(ByVal i_oApp As AppHost) As Byte()
+        Return i_oApp.UI(Function()
+                             Using loStream As New MemoryStream()
+                                 CType(GetField(i_oApp.Form, "moLargeMapBitmap"), Bitmap).Save(loStream, Imaging.ImageFormat.Png)
+                                 Return loStream.ToArray()
+                             End Using
+                         End Function)
+    End Function
+
+    Private Shared Function LogCount(ByVal i_oApp As AppHost, ByVal i_sText As String) As Integer
+        Return i_oApp.Log().Count(Function(l) l.StartsWith(i_sText))
+    End Function
+
+    ''' <summary>
+    ''' A key pressed as a user does, on the X display the program runs on.
+    ''' </summary>
+    Private Shared Sub PressKey(ByVal i_oApp As AppHost, ByVal i_sKey As String)
+        Dim lnWindow As Long = i_oApp.UI(Function() i_oApp.Form.Handle.ToInt64())
+        Process.Start("xdotool", "windowfocus --sync " & lnWindow & " key " & i_sKey).WaitForExit()
+    End Sub
+
+    <Fact>
+    Public Sub RefreshMapShowsMapAndChecksItsMistakes()
+        Dim loServer As MapServer = Server()
+        WriteSettings("ComPort = 3", "DefaultView = 1")
+        Using loRcv As New Receiver(3), loApp As New AppHost()
+            Dim loForm As GALBERA_Main = loApp.Form
+            loApp.UI(Sub() loForm.mnuRefreshMap.PerformClick())
+            Assert.True(loApp.WaitLog("No data to load to map"))
+
+            Assert.True(StartGps(loApp))
+            loRcv.Fix(49.5, 84.25)
+            Assert.True(loApp.WaitText(loForm.txtLatitude, "49.5000"))
+            loServer.pnDelay = 2500
+            loApp.UI(Sub() loForm.mnuRefreshMap.PerformClick())
+            Assert.True(WaitFor(Function() loApp.UI(Function() loForm.atxMapStatus.Visible)))
+            loApp.UI(Sub() loForm.mnuRefreshMap.PerformClick())
+            Assert.True(loApp.WaitLog("Map Already Loading"))
+            Assert.True(loApp.WaitLog("Map Load Time: "))
+            Assert.True(WaitFor(Function() loApp.UI(Function() loForm.PictureBox1.Image IsNot Nothing)))
+            Assert.False(loApp.UI(Function() loForm.atxMapStatus.Visible))
+            Assert.Empty(Directory.GetFiles("/", "map_*.gif"))
+            Dim laFirst() As Byte = MapBytes(loApp)
+
+            loServer.pnDelay = 0
+            loRcv.Fix(49.6, 84.35)
+            Assert.True(loApp.WaitText(loForm.txtLatitude, "49.6000"))
+            PressKey(loApp, "F5")
+            Assert.True(WaitFor(Function() LogCount(loApp, "Map Load Time") = 2))
+            Assert.NotEqual(laFirst, MapBytes(loApp))
+
+            loServer.Stop()
+            Try
+                loApp.UI(Sub() loForm.mnuRefreshMap.PerformClick())
+                Assert.True(loApp.WaitLog("Error:\map_"))
+                Thread.Sleep(1500)
+            Finally
+                loServer.Start()
+            End Try
+            Dim loShown As Object = GetField(loForm, "moLargeMapBitmap")
+            loApp.UI(Sub() loForm.mnuRefreshMap.PerformClick())
+            Assert.True(WaitFor(Function() GetField(loForm, "moLargeMapBitmap") IsNot loShown))
+            Assert.Single(loApp.Log(), Function(l) l.StartsWith("Error:\map_"))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Starts the GPS, sends a fix and loads a map in map view.
+    ''' </summary>
+    Private Shared Sub LoadMap(ByVal i_oApp As AppHost, ByVal i_oRcv As Receiver)
+        Assert.True(StartGps(i_oApp))
+        i_oRcv.Fix(49.5, 84.25)
+        Assert.True(i_oApp.WaitText(i_oApp.Form.txtLatitude, "49.5000"))
+        i_oApp.UI(Sub() i_oApp.Form.mnuRefreshMap.PerformClick())
+        Assert.True(WaitFor(Function() i_oApp.UI(Function() i_oApp.Form.PictureBox1.Image IsNot Nothing)))
+    End Sub
+
+    Private Shared Function Shown(ByVal i_oApp As AppHost) As Byte()
+        Return i_oApp.UI(Function()
+                             Using loStream As New MemoryStream()
+                                 i_oApp.Form.PictureBox1.Image.Save(loStream, Imaging.ImageFormat.Png)
+                                 Return loStream.ToArray()
+                             End Using
+                         End Function)
+    End Function
+
+    <Fact>
+    Public Sub AbortLoadShowsNoMapAndLaterRefreshWorks()
+        Dim loServer As MapServer = Server()
+        WriteSettings("ComPort = 3", "DefaultView = 1")
+        Using loRcv As New Receiver(3), loApp As New AppHost()
+            Dim loForm As GALBERA_Main = loApp.Form
+            Assert.True(StartGps(loApp))
+            loRcv.Fix(49.5, 84.25)
+            Assert.True(loApp.WaitText(loForm.txtLatitude, "49.5000"))
+            loServer.pnDelay = 3000
+            loApp.UI(Sub() loForm.mnuRefreshMap.PerformClick())
+            Assert.True(WaitFor(Function() loApp.UI(Function() loForm.atxMapStatus.Visible)))
+            loApp.UI(Sub() loForm.mnuAbortLoad.PerformClick())
+            Assert.True(WaitFor(Function() GetField(loForm, "_moMapquest") Is Nothing))
+            Thread.Sleep(3500)
+            Assert.Null(loApp.UI(Function() loForm.PictureBox1.Image))
+
+            loServer.pnDelay = 0
+            loApp.UI(Sub() loForm.mnuRefreshMap.PerformClick())
+            Assert.True(WaitFor(Function() loApp.UI(Function() loForm.PictureBox1.Image IsNot Nothing)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ZoomStepsWithinRangeAndPanIsClampedToImage()
+        Server()
+        WriteSettings("ComPort = 3", "DefaultView = 1", "MapWidth = 1600", "MapHeight = 1200")
+        Using loRcv As New Receiver(3), loApp As New AppHost()
+            Dim loForm As GALBERA_Main = loApp.Form
+            LoadMap(loApp, loRcv)
+            Dim laZoom4() As Byte = Shown(loApp)
+            PressKey(loApp, "F3")
+            Assert.True(WaitFor(Function() CInt(GetField(loForm, "mnZoomIndex")) = 3))
+            Assert.NotEqual(laZoom4, Shown(loApp))
+            For lnStep As Integer = 1 To 4
+                loApp.UI(Sub() loForm.mnuZoomOut.PerformClick())
+            Next
+            Assert.Equal(0, CInt(GetField(loForm, "mnZoomIndex")))
+            loApp.UI(Sub() loForm.mnuZoomIn.PerformClick())
+            Assert.Equal(1, CInt(GetField(loForm, "mnZoomIndex")))
+            For lnStep As Integer = 1 To 3
+                loApp.UI(Sub() loForm.mnuZoomIn.PerformClick())
+            Next
+            PressKey(loApp, "F1")
+            Thread.Sleep(300)
+            Assert.Equal(4, CInt(GetField(loForm, "mnZoomIndex")))
+            Assert.Equal(laZoom4, Shown(loApp))
+
+            Dim lnX As Integer = CInt(GetField(loForm, "mnOffsetX"))
+            Dim lnY As Integer = CInt(GetField(loForm, "mnOffsetY"))
+            PressKey(loApp, "Right")
+            PressKey(loApp, "Up")
+            Assert.True(WaitFor(Function() CInt(GetField(loForm, "mnOffsetX")) = lnX + 5 AndAlso CInt(GetField(loForm, "mnOffsetY")) = lnY - 5))
+
+            Dim lnPicture As Long = loApp.UI(Function() loForm.PictureBox1.Handle.ToInt64())
+            Process.Start("xdotool", "mousemove --window " & lnPicture & " 100 100 mousedown 1 mousemove --window " & lnPicture & " 80 90 mouseup 1").WaitForExit()
+            Assert.True(WaitFor(Function() CInt(GetField(loForm, "mnOffsetX")) = lnX + 25 AndAlso CInt(GetField(loForm, "mnOffsetY")) = lnY + 5))
+            Process.Start("xdotool", "mousemove --window " & lnPicture & " 10 10 mousedown 1 mousemove --window " & lnPicture & " 600 400 mouseup 1").WaitForExit()
+            Assert.True(WaitFor(Function() CInt(GetField(loForm, "mnOffsetX")) = 0 AndAlso CInt(GetField(loForm, "mnOffsetY")) = 0))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AutoMapLoadsMapOnlyForMovedFix()
+        Dim loServer As MapServer = Server()
+        WriteSettings("ComPort = 3", "DefaultView = 1", "AutoMap = True")
+        Using loRcv As New Receiver(3), loApp As New AppHost()
+            Dim loForm As GALBERA_Main = loApp.Form
+            Assert.True(StartGps(loApp))
+            loRcv.Fix(49.5, 84.25)
+            Assert.True(WaitFor(Function() loApp.UI(Function() loForm.PictureBox1.Image IsNot Nothing)))
+            Assert.True(WaitFor(Function() GetField(loForm, "_moMapquest") Is Nothing))
+            Dim lnRequests As Integer = loServer.pnRequests
+            loRcv.Fix(49.5, 84.25)
+            loRcv.Fix(49.50005, 84.25)
+            Assert.True(loApp.WaitText(loForm.txtLatitude, "49.50005"))
+            Thread.Sleep(1000)
+            Assert.Equal(lnRequests, loServer.pnRequests)
+            loRcv.Fix(49.6, 84.25)
+            Assert.True(WaitFor(Function() loServer.pnRequests = lnRequests + 2))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MapMenuAndKeysActOnlyInMapView()
+        Dim loServer As MapServer = Server()
+        WriteSettings("ComPort = 3", "DefaultView = 0")
+        Using loRcv As New Receiver(3), loApp As New AppHost()
+            Dim loForm As GALBERA_Main = loApp.Form
+            Assert.False(loApp.UI(Function() loForm.mnuMainMap.Enabled))
+            Assert.True(StartGps(loApp))
+            loRcv.Fix(49.5, 84.25)
+            Assert.True(loApp.WaitText(loForm.txtLatitude, "49.5000"))
+            Dim lnRequests As Integer = loServer.pnRequests
+            PressKey(loApp, "F5")
+            Thread.Sleep(1000)
+            Assert.Equal(lnRequests, loServer.pnRequests)
+            Assert.Null(GetField(loForm, "_moMapquest"))
+
+            loApp.UI(Sub() loForm.mnuMap.PerformClick())
+            Assert.True(loApp.UI(Function() loForm.mnuMainMap.Enabled AndAlso loForm.pnMap.Visible))
+            PressKey(loApp, "F5")
+            Assert.True(WaitFor(Function() loApp.UI(Function() loForm.PictureBox1.Image IsNot Nothing)))
+        End Using
+    End Sub
+
+End Class
