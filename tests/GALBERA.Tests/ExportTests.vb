@@ -12,11 +12,6 @@ Public Class ExportTests
         WriteSettings({"ComPort = 3", "ExportManualPromptMarker = False", "ExportPeriodMarker = M1"}.Concat(i_aLines).ToArray())
     End Sub
 
-    Private Shared Function StartGps(ByVal i_oApp As AppHost) As Boolean
-        i_oApp.UI(Sub() i_oApp.Form.cmdGPSStartStop.PerformClick())
-        Return i_oApp.WaitLog("GpsCommState:Running")
-    End Function
-
     Private Shared Sub StopGps(ByVal i_oApp As AppHost)
         i_oApp.UI(Sub() i_oApp.Form.cmdGPSStartStop.PerformClick())
         Assert.True(i_oApp.WaitText(i_oApp.Form.cmdGPSStartStop, "Start"))
@@ -30,7 +25,7 @@ Public Class ExportTests
         WaitFor(Function()
                     Dim laFiles() As String = ExportFiles(i_sPattern)
                     If laFiles.Length <> 1 Then Return False
-                    laLines = File.ReadAllLines(laFiles(0))
+                    laLines = ReadLines(laFiles(0))
                     Return laLines.Length >= i_nCount
                 End Function)
         Return laLines
@@ -40,7 +35,7 @@ Public Class ExportTests
     Public Sub FileDistanceWritesHeaderOnceAndOneRowPerMove()
         Settings("ExportType = 1", "ExportPeriod = 0", "ExportPerionLogitude = 0.001", "ExportPerionLatitude = 0.001")
         Using loRcv As New Receiver(3), loApp As New AppHost()
-            Assert.True(StartGps(loApp))
+            Assert.True(loApp.StartGps())
             loRcv.Fix(49.5, 84.25)
             Assert.Equal(2, WaitLines("GPS-*.txt", 2).Length)
             loRcv.Fix(49.5, 84.25)
@@ -55,7 +50,7 @@ Public Class ExportTests
             StopGps(loApp)
 
             Thread.Sleep(1100)
-            Assert.True(StartGps(loApp))
+            Assert.True(loApp.StartGps())
             loRcv.Fix(49.6, 84.25)
             Assert.True(WaitFor(Function() ExportFiles("GPS-*.txt").Length = 2))
         End Using
@@ -65,7 +60,7 @@ Public Class ExportTests
     Public Sub TimePeriodWritesRowsWhileRunningAndNoneAfterStop()
         Settings("ExportType = 1", "ExportPeriod = 1", "ExportPeriodSeconds = 1")
         Using loRcv As New Receiver(3), loApp As New AppHost()
-            Assert.True(StartGps(loApp))
+            Assert.True(loApp.StartGps())
             loRcv.Fix(49.5, 84.25)
             Assert.True(WaitLines("GPS-*.txt", 4).Length >= 4)
             StopGps(loApp)
@@ -79,7 +74,7 @@ Public Class ExportTests
     Public Sub ManualExportWritesRowPerClickAndDisabledTypeSaysSo()
         Settings("ExportType = 1", "ExportPeriod = 2")
         Using loRcv As New Receiver(3), loApp As New AppHost()
-            Assert.True(StartGps(loApp))
+            Assert.True(loApp.StartGps())
             Assert.True(loApp.UI(Function() loApp.Form.cmdExportManual.Visible AndAlso loApp.Form.cmdExportManual.Text = "Export"))
             loRcv.Fix(49.5, 84.25)
             Assert.True(loApp.WaitText(loApp.Form.txtLatitude, "49.5000"))
@@ -87,13 +82,15 @@ Public Class ExportTests
             Assert.Empty(ExportFiles("GPS-*.txt"))
             loApp.UI(Sub() loApp.Form.cmdExportManual.PerformClick())
             Assert.Equal(2, WaitLines("GPS-*.txt", 2).Length)
+            ' One export runs at a time: the button starts none while the last is still writing.
+            Assert.True(WaitFor(Function() GetField(loApp.Form, "moExportThread") Is Nothing))
             loApp.UI(Sub() loApp.Form.cmdExportManual.PerformClick())
             Assert.Equal(3, WaitLines("GPS-*.txt", 3).Length)
         End Using
 
         Settings("ExportType = 0", "ExportPeriod = 2")
         Using loRcv As New Receiver(3), loApp As New AppHost()
-            Assert.True(StartGps(loApp))
+            Assert.True(loApp.StartGps())
             loApp.Post(Sub() loApp.Form.cmdExportManual.PerformClick())
             Assert.Equal("Manual export for export type disabled is not supported.", loApp.MessageBoxText())
         End Using
@@ -104,7 +101,7 @@ Public Class ExportTests
         Settings("ExportType = 1", "ExportPeriod = 0", "ExportManualPromptMarker = True")
         Using loRcv As New Receiver(3), loApp As New AppHost()
             Dim loButton As Button = loApp.Form.cmdExportManual
-            Assert.True(StartGps(loApp))
+            Assert.True(loApp.StartGps())
             Assert.Equal("Marker", loApp.UI(Function() loButton.Text))
 
             loApp.Post(Sub() loButton.PerformClick())
@@ -112,20 +109,21 @@ Public Class ExportTests
             Assert.Equal("M1", loApp.UI(Function() loPrompt.txtMarker.Text))
             loApp.UI(Sub() loPrompt.txtMarker.Text = "Gate7")
             loApp.UI(Sub() loPrompt.cmdOK.PerformClick())
+            Assert.True(WaitFor(Function() CStr(GetField(loApp.Form, "msCurrentMarker")) = "Gate7"))
 
             loApp.Post(Sub() loButton.PerformClick())
             loPrompt = loApp.Dialog(Of fNamePrompt)()
             Assert.Equal("Gate7", loApp.UI(Function() loPrompt.txtMarker.Text))
             loApp.UI(Sub() loPrompt.txtMarker.Text = "Other")
             loApp.UI(Sub() loPrompt.cmdCancel.PerformClick())
-            Assert.True(WaitFor(Function() loApp.UI(Function() Application.OpenForms.Count) = 1))
+            loApp.WaitClosed()
 
             loRcv.Fix(49.5, 84.25)
             Assert.StartsWith("Gate7,", WaitLines("GPS-*.txt", 2).Last())
             StopGps(loApp)
 
             ClearExportDir()
-            Assert.True(StartGps(loApp))
+            Assert.True(loApp.StartGps())
             loRcv.Fix(49.6, 84.25)
             Assert.StartsWith("Gate7,", WaitLines("GPS-*.txt", 2).Last())
         End Using
@@ -135,7 +133,7 @@ Public Class ExportTests
     Public Sub KmlExportIsWellFormedWithPlacemarksAndSatelliteText()
         Settings("ExportType = 3", "ExportPeriod = 0", "ExportKMLSatelliteInformation = True")
         Using loRcv As New Receiver(3), loApp As New AppHost()
-            Assert.True(StartGps(loApp))
+            Assert.True(loApp.StartGps())
             loRcv.Fix(49.5, 84.25)
             Assert.True(WaitLines("GPS-*.kml", 10).Length >= 10)
             loRcv.Fix(49.6, 84.25, 120)
@@ -155,7 +153,7 @@ Public Class ExportTests
     Public Sub SatelliteExportWritesTotalsAndOneRowPerSatellite()
         Settings("ExportType = 4", "ExportPeriod = 0")
         Using loRcv As New Receiver(3), loApp As New AppHost()
-            Assert.True(StartGps(loApp))
+            Assert.True(loApp.StartGps())
             loRcv.Fix(49.5, 84.25)
             Assert.True(loApp.WaitText(loApp.Form.txtNumSat, "2:2:3"))
             loRcv.Fix(49.6, 84.25)
@@ -174,7 +172,7 @@ Public Class ExportTests
         loFree.Stop()
         Settings("ExportType = 2", "ExportPeriod = 0", "ExportIP = 127.0.0.1", "ExportPort = " & lnPort, "ExportIPID = GALBERA")
         Using loRcv As New Receiver(3), loApp As New AppHost()
-            Assert.True(StartGps(loApp))
+            Assert.True(loApp.StartGps())
             loRcv.Fix(49.5, 84.25)
             Assert.True(loApp.WaitLog("SocketException"))
 
@@ -197,11 +195,11 @@ Public Class ExportTests
     Public Sub ExportLogRecordsDebugLinesAndAppendsOnNextStart()
         Settings("ExportType = 0", "ExportLog = True")
         Using loRcv As New Receiver(3), loApp As New AppHost()
-            Assert.True(StartGps(loApp))
+            Assert.True(loApp.StartGps())
             loRcv.Fix(49.5, 84.25)
             Assert.True(loApp.WaitLog("$GPGGA"))
             StopGps(loApp)
-            Assert.True(StartGps(loApp))
+            Assert.True(loApp.StartGps())
             StopGps(loApp)
         End Using
         Dim laLines() As String = File.ReadAllLines(ExportFiles("GPS-LOG.txt").Single())
@@ -215,7 +213,7 @@ Public Class ExportTests
     Public Sub ChangingExportTypeWhileRunningClosesKmlAndStartsNewExport()
         Settings("ExportType = 3", "ExportPeriod = 0")
         Using loRcv As New Receiver(3), loApp As New AppHost()
-            Assert.True(StartGps(loApp))
+            Assert.True(loApp.StartGps())
             loRcv.Fix(49.5, 84.25)
             Assert.True(WaitLines("GPS-*.kml", 10).Length >= 10)
 

@@ -7,11 +7,6 @@ Imports PsionTeklogix.Power
 ''' </summary>
 Public Class GpsTests
 
-    Private Shared Function StartGps(ByVal i_oApp As AppHost) As Boolean
-        i_oApp.UI(Sub() i_oApp.Form.cmdGPSStartStop.PerformClick())
-        Return i_oApp.WaitLog("GpsCommState:Running")
-    End Function
-
     Private Shared Function Hex(ByVal i_aBytes() As Byte) As String
         Return BitConverter.ToString(i_aBytes)
     End Function
@@ -21,7 +16,7 @@ Public Class GpsTests
         WriteSettings("ComPort = 3", "SpeedUnits = 1", "AltitudeUnits = 1")
         Using loRcv As New Receiver(3), loApp As New AppHost()
             Dim loForm As GALBERA_Main = loApp.Form
-            Assert.True(StartGps(loApp))
+            Assert.True(loApp.StartGps())
             Assert.Equal("Stop", loApp.UI(Function() loForm.cmdGPSStartStop.Text))
 
             loRcv.Fix(49.5, 84.25, 100)
@@ -63,7 +58,7 @@ Public Class GpsTests
     Public Sub GpsLogListsSentencesNewestFirstAndEnterShowsLine()
         WriteSettings("ComPort = 3", "ShowGPSData = True")
         Using loRcv As New Receiver(3), loApp As New AppHost()
-            Assert.True(StartGps(loApp))
+            Assert.True(loApp.StartGps())
             loRcv.Fix(49.5, 84.25)
             Assert.True(loApp.WaitLog("$GPVTG"))
             Dim laLog() As String = loApp.Log()
@@ -78,7 +73,7 @@ Public Class GpsTests
 
         WriteSettings("ComPort = 3", "ShowGPSData = False")
         Using loRcv As New Receiver(3), loApp As New AppHost()
-            Assert.True(StartGps(loApp))
+            Assert.True(loApp.StartGps())
             loRcv.Fix(49.5, 84.25)
             Assert.True(loApp.WaitText(loApp.Form.txtLatitude, "49.5000"))
             Assert.DoesNotContain(loApp.Log(), Function(l) l.StartsWith("$GP"))
@@ -90,7 +85,7 @@ Public Class GpsTests
         WriteSettings("ComPort = 3", "DefaultView = 2")
         Using loRcv As New Receiver(3), loApp As New AppHost()
             Dim loForm As GALBERA_Main = loApp.Form
-            Assert.True(StartGps(loApp))
+            Assert.True(loApp.StartGps())
             loRcv.Fix(49.5, 84.25)
             Assert.True(loApp.WaitText(loForm.lblSatNum3, "20"))
             Assert.Equal("5", loApp.UI(Function() loForm.lblSatNum1.Text))
@@ -112,7 +107,7 @@ Public Class GpsTests
         WriteSettings("ComPort = 3")
         Using loRcv As New Receiver(3), loApp As New AppHost()
             Dim loForm As GALBERA_Main = loApp.Form
-            Assert.True(StartGps(loApp))
+            Assert.True(loApp.StartGps())
             loRcv.Fix(49.5, 84.25)
             Assert.True(loApp.WaitText(loForm.txtNumSat, "2:2:3"))
 
@@ -140,7 +135,7 @@ Public Class GpsTests
     Public Sub ColdStartSendsSirfSentenceAndUbxReset()
         WriteSettings("ComPort = 3")
         Using loRcv As New Receiver(3), loApp As New AppHost()
-            Assert.True(StartGps(loApp))
+            Assert.True(loApp.StartGps())
             loApp.UI(Sub() loApp.Form.mnuColdReset.PerformClick())
             Dim laSent() As Byte = loRcv.Received()
             Dim lsBody As String = "PSRF104,0,0,0,4800,237759,1946,12,4"
@@ -153,7 +148,7 @@ Public Class GpsTests
     Public Sub QuerySbasSendsUbxQueryAndLogsReplies()
         WriteSettings("ComPort = 3")
         Using loRcv As New Receiver(3), loApp As New AppHost()
-            Assert.True(StartGps(loApp))
+            Assert.True(loApp.StartGps())
             loApp.UI(Sub() loApp.Form.mnuAntarisQuerySBAS.PerformClick())
             Assert.Equal("B5-62-06-16-00-00-1C-5A", Hex(loRcv.Received()))
 
@@ -173,7 +168,7 @@ Public Class GpsTests
     Public Sub WaasEnableSendsItsCommandsOnceAtFirstFix()
         WriteSettings("ComPort = 3", "WAAS = 1")
         Using loRcv As New Receiver(3), loApp As New AppHost()
-            Assert.True(StartGps(loApp))
+            Assert.True(loApp.StartGps())
             loRcv.Fix(49.5, 84.25)
             Assert.True(loApp.WaitLog("Sent WAAS ON"))
             Dim laSent() As Byte = loRcv.Received()
@@ -194,7 +189,7 @@ Public Class GpsTests
         WriteSettings("ComPort = 3", "TotalWaitTime = 2000")
         Using loRcv As New Receiver(3), loApp As New AppHost()
             Dim loForm As GALBERA_Main = loApp.Form
-            Assert.True(StartGps(loApp))
+            Assert.True(loApp.StartGps())
 
             PowerManagement.ReportTransition("SUSPEND")
             PowerManagement.ReportTransition("BACKLIGHTOFF")

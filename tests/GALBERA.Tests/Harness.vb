@@ -39,6 +39,16 @@ Public Module Harness
         Return Directory.GetFiles(ExportDir, i_sPattern)
     End Function
 
+    ''' <summary>
+    ''' Reads a file the program may be writing: Mono keeps Windows' sharing rules within a process,
+    ''' so a plain read would make the program's next write fail.
+    ''' </summary>
+    Public Function ReadLines(ByVal i_sFile As String) As String()
+        Using loReader As New StreamReader(New FileStream(i_sFile, FileMode.Open, FileAccess.Read, FileShare.ReadWrite Or FileShare.Delete))
+            Return loReader.ReadToEnd().Split({vbCrLf, vbLf}, StringSplitOptions.None).Reverse().SkipWhile(Function(l) l = "").Reverse().ToArray()
+        End Using
+    End Function
+
     Public Function GetField(ByVal i_oObject As Object, ByVal i_sName As String) As Object
         Return i_oObject.GetType().GetField(i_sName, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(i_oObject)
     End Function
@@ -84,11 +94,21 @@ Public Class AppHost
     Public Function Dialog(Of T As Form)() As T
         Dim loForm As T = Nothing
         Assert.True(WaitFor(Function()
-                                loForm = UI(Function() Application.OpenForms.OfType(Of T)().FirstOrDefault())
-                                Return loForm IsNot Nothing AndAlso UI(Function() loForm.Visible)
+                                ' A dialog closed just before may linger in OpenForms until it is destroyed.
+                                loForm = UI(Function() Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) Not f.IsDisposed AndAlso f.Visible))
+                                Return loForm IsNot Nothing
                             End Function), "no " & GetType(T).Name)
         Return loForm
     End Function
+
+    ''' <summary>
+    ''' Waits until only the main form is open and the click that opened the dialog has returned.
+    ''' </summary>
+    Public Sub WaitClosed()
+        Assert.True(WaitFor(Function() UI(Function() Application.OpenForms.Cast(Of Form)().Count(Function(f) Not f.IsDisposed AndAlso f.Visible)) = 1))
+        UI(Sub()
+           End Sub)
+    End Sub
 
     ''' <summary>
     ''' Waits for a message box, closes it and returns its text.
@@ -114,6 +134,15 @@ Public Class AppHost
 
     Public Function WaitText(ByVal i_oControl As Control, ByVal i_sText As String, Optional ByVal i_nSeconds As Integer = 10) As Boolean
         Return WaitFor(Function() UI(Function() i_oControl.Text) = i_sText, i_nSeconds)
+    End Function
+
+    ''' <summary>
+    ''' Start, once the port is open and read.
+    ''' </summary>
+    Public Function StartGps() As Boolean
+        Dim lnRunning As Integer = Log().Count(Function(l) l = "GpsCommState:Running")
+        UI(Sub() Form.cmdGPSStartStop.PerformClick())
+        Return WaitFor(Function() Log().Count(Function(l) l = "GpsCommState:Running") > lnRunning)
     End Function
 
     ''' <summary>

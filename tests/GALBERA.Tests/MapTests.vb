@@ -27,21 +27,27 @@ End Module
 ''' </summary>
 Public Class MapTests
 
-    Private Shared Function StartGps(ByVal i_oApp As AppHost) As Boolean
-        i_oApp.UI(Sub() i_oApp.Form.cmdGPSStartStop.PerformClick())
-        Return i_oApp.WaitLog("GpsCommState:Running")
-    End Function
-
     ''' <summary>
-    ''' The loaded map, as PNG bytes, to compare one map with another.
+    ''' A picture as PNG bytes, to compare one with another.
     ''' </summary>
-    Private Shared Function MapBytes(ByVal i_oApp As AppHost) As Byte()
+    Private Shared Function PngBytes(ByVal i_oApp As AppHost, ByVal i_fImage As Func(Of Image)) As Byte()
         Return i_oApp.UI(Function()
                              Using loStream As New MemoryStream()
-                                 CType(GetField(i_oApp.Form, "moLargeMapBitmap"), Bitmap).Save(loStream, Imaging.ImageFormat.Png)
+                                 i_fImage().Save(loStream, Imaging.ImageFormat.Png)
                                  Return loStream.ToArray()
                              End Using
                          End Function)
+    End Function
+
+    ''' <summary>
+    ''' The map as loaded, and the part of it shown.
+    ''' </summary>
+    Private Shared Function MapBytes(ByVal i_oApp As AppHost) As Byte()
+        Return PngBytes(i_oApp, Function() CType(GetField(i_oApp.Form, "moLargeMapBitmap"), Bitmap))
+    End Function
+
+    Private Shared Function Shown(ByVal i_oApp As AppHost) As Byte()
+        Return PngBytes(i_oApp, Function() i_oApp.Form.PictureBox1.Image)
     End Function
 
     Private Shared Function LogCount(ByVal i_oApp As AppHost, ByVal i_sText As String) As Integer
@@ -65,9 +71,10 @@ Public Class MapTests
             loApp.UI(Sub() loForm.mnuRefreshMap.PerformClick())
             Assert.True(loApp.WaitLog("No data to load to map"))
 
-            Assert.True(StartGps(loApp))
+            Assert.True(loApp.StartGps())
             loRcv.Fix(49.5, 84.25)
             Assert.True(loApp.WaitText(loForm.txtLatitude, "49.5000"))
+            Dim laMapFiles() As String = Directory.GetFiles("/", "map_*.gif")
             loServer.pnDelay = 2500
             loApp.UI(Sub() loForm.mnuRefreshMap.PerformClick())
             Assert.True(WaitFor(Function() loApp.UI(Function() loForm.atxMapStatus.Visible)))
@@ -76,7 +83,7 @@ Public Class MapTests
             Assert.True(loApp.WaitLog("Map Load Time: "))
             Assert.True(WaitFor(Function() loApp.UI(Function() loForm.PictureBox1.Image IsNot Nothing)))
             Assert.False(loApp.UI(Function() loForm.atxMapStatus.Visible))
-            Assert.Empty(Directory.GetFiles("/", "map_*.gif"))
+            Assert.Equal(laMapFiles, Directory.GetFiles("/", "map_*.gif"))
             Dim laFirst() As Byte = MapBytes(loApp)
 
             loServer.pnDelay = 0
@@ -105,21 +112,12 @@ Public Class MapTests
     ''' Starts the GPS, sends a fix and loads a map in map view.
     ''' </summary>
     Private Shared Sub LoadMap(ByVal i_oApp As AppHost, ByVal i_oRcv As Receiver)
-        Assert.True(StartGps(i_oApp))
+        Assert.True(i_oApp.StartGps())
         i_oRcv.Fix(49.5, 84.25)
         Assert.True(i_oApp.WaitText(i_oApp.Form.txtLatitude, "49.5000"))
         i_oApp.UI(Sub() i_oApp.Form.mnuRefreshMap.PerformClick())
         Assert.True(WaitFor(Function() i_oApp.UI(Function() i_oApp.Form.PictureBox1.Image IsNot Nothing)))
     End Sub
-
-    Private Shared Function Shown(ByVal i_oApp As AppHost) As Byte()
-        Return i_oApp.UI(Function()
-                             Using loStream As New MemoryStream()
-                                 i_oApp.Form.PictureBox1.Image.Save(loStream, Imaging.ImageFormat.Png)
-                                 Return loStream.ToArray()
-                             End Using
-                         End Function)
-    End Function
 
     <Fact>
     Public Sub AbortLoadShowsNoMapAndLaterRefreshWorks()
@@ -127,7 +125,7 @@ Public Class MapTests
         WriteSettings("ComPort = 3", "DefaultView = 1")
         Using loRcv As New Receiver(3), loApp As New AppHost()
             Dim loForm As GALBERA_Main = loApp.Form
-            Assert.True(StartGps(loApp))
+            Assert.True(loApp.StartGps())
             loRcv.Fix(49.5, 84.25)
             Assert.True(loApp.WaitText(loForm.txtLatitude, "49.5000"))
             loServer.pnDelay = 3000
@@ -178,7 +176,9 @@ Public Class MapTests
             Dim lnPicture As Long = loApp.UI(Function() loForm.PictureBox1.Handle.ToInt64())
             Process.Start("xdotool", "mousemove --window " & lnPicture & " 100 100 mousedown 1 mousemove --window " & lnPicture & " 80 90 mouseup 1").WaitForExit()
             Assert.True(WaitFor(Function() CInt(GetField(loForm, "mnOffsetX")) = lnX + 25 AndAlso CInt(GetField(loForm, "mnOffsetY")) = lnY + 5))
-            Process.Start("xdotool", "mousemove --window " & lnPicture & " 10 10 mousedown 1 mousemove --window " & lnPicture & " 600 400 mouseup 1").WaitForExit()
+            For lnDrag As Integer = 1 To 3
+                Process.Start("xdotool", "mousemove --window " & lnPicture & " 10 10 mousedown 1 mousemove --window " & lnPicture & " 310 310 mouseup 1").WaitForExit()
+            Next
             Assert.True(WaitFor(Function() CInt(GetField(loForm, "mnOffsetX")) = 0 AndAlso CInt(GetField(loForm, "mnOffsetY")) = 0))
         End Using
     End Sub
@@ -189,7 +189,7 @@ Public Class MapTests
         WriteSettings("ComPort = 3", "DefaultView = 1", "AutoMap = True")
         Using loRcv As New Receiver(3), loApp As New AppHost()
             Dim loForm As GALBERA_Main = loApp.Form
-            Assert.True(StartGps(loApp))
+            Assert.True(loApp.StartGps())
             loRcv.Fix(49.5, 84.25)
             Assert.True(WaitFor(Function() loApp.UI(Function() loForm.PictureBox1.Image IsNot Nothing)))
             Assert.True(WaitFor(Function() GetField(loForm, "_moMapquest") Is Nothing))
@@ -201,6 +201,7 @@ Public Class MapTests
             Assert.Equal(lnRequests, loServer.pnRequests)
             loRcv.Fix(49.6, 84.25)
             Assert.True(WaitFor(Function() loServer.pnRequests = lnRequests + 2))
+            Assert.True(WaitFor(Function() GetField(loForm, "_moMapquest") Is Nothing))
         End Using
     End Sub
 
@@ -211,7 +212,7 @@ Public Class MapTests
         Using loRcv As New Receiver(3), loApp As New AppHost()
             Dim loForm As GALBERA_Main = loApp.Form
             Assert.False(loApp.UI(Function() loForm.mnuMainMap.Enabled))
-            Assert.True(StartGps(loApp))
+            Assert.True(loApp.StartGps())
             loRcv.Fix(49.5, 84.25)
             Assert.True(loApp.WaitText(loForm.txtLatitude, "49.5000"))
             Dim lnRequests As Integer = loServer.pnRequests

@@ -48,12 +48,13 @@ Public Class PortListTests
                 loApp.UI(Sub() loList.lstPorts.SelectedIndex = 1)
                 loApp.UI(Sub() loList.Button1.PerformClick())
                 Assert.True(WaitFor(Function() loApp.UI(Function() loApp.Form.NumericUpDown1.Value) = 6))
+                loApp.WaitClosed()
 
                 loApp.Post(Sub() loApp.Form.cmdList.PerformClick())
                 loList = loApp.Dialog(Of fSerialList)()
                 loApp.UI(Sub() loList.lstPorts.SelectedIndex = 2)
                 loApp.UI(Sub() loList.Button2.PerformClick())
-                Assert.True(WaitFor(Function() loApp.UI(Function() Application.OpenForms.Count) = 1))
+                loApp.WaitClosed()
                 Assert.Equal(6, loApp.UI(Function() loApp.Form.NumericUpDown1.Value))
             End Using
         Finally

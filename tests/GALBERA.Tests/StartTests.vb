@@ -23,7 +23,7 @@ Public Class StartTests
             Dim loOptions As fGALBERA_Options = loApp.Dialog(Of fGALBERA_Options)()
             loApp.UI(Sub() loOptions.cboSpeedUnits.SelectedIndex = 1)
             loApp.UI(Sub() loOptions.cmdCancel.PerformClick())
-            Assert.True(WaitFor(Function() loApp.UI(Function() Application.OpenForms.OfType(Of fGALBERA_Options)().Count()) = 0))
+            loApp.WaitClosed()
             Assert.Equal("Speed(mph):", loApp.UI(Function() loApp.Form.lblSpeed.Text))
 
             loApp.Post(Sub() loApp.Form.mnuOptions.PerformClick())
@@ -53,7 +53,7 @@ Public Class StartTests
             Assert.Equal("Version: 1.0", loApp.UI(Function() loAbout.lblVersion.Text))
             Assert.NotNull(loApp.UI(Function() loAbout.PictureBox1.Image))
             loApp.UI(Sub() loAbout.cmdClose.PerformClick())
-            Assert.True(WaitFor(Function() loApp.UI(Function() Application.OpenForms.Count) = 1))
+            loApp.WaitClosed()
         End Using
     End Sub
 
