@@ -115,8 +115,8 @@ Namespace OpenNETCF.IO.Serial
 
     ''' <summary>
     ''' The receiver's line, as the GPS reads it. Mono's SerialPort sets the modem lines when it opens
-    ''' and fails on a pseudo-terminal, which has none; such a device (raw already, as socat makes it)
-    ''' is read and written through libc instead.
+    ''' and fails on a pseudo-terminal, which has none; such a device is set raw and read and written
+    ''' through libc instead.
     ''' </summary>
     Friend Class SerialDevice
 
@@ -131,21 +131,40 @@ Namespace OpenNETCF.IO.Serial
         Private Declare Function read Lib "libc" (ByVal fd As Integer, ByVal buffer() As Byte, ByVal count As System.IntPtr) As System.IntPtr
         Private Declare Function write Lib "libc" (ByVal fd As Integer, ByVal buffer() As Byte, ByVal count As System.IntPtr) As System.IntPtr
         Private Declare Function close Lib "libc" (ByVal fd As Integer) As Integer
+        Private Declare Function ioctl Lib "libc" (ByVal fd As Integer, ByVal request As Integer, ByRef value As Integer) As Integer
+        Private Declare Function tcgetattr Lib "libc" (ByVal fd As Integer, ByVal termios() As Byte) As Integer
+        Private Declare Sub cfmakeraw Lib "libc" (ByVal termios() As Byte)
+        Private Declare Function tcsetattr Lib "libc" (ByVal fd As Integer, ByVal action As Integer, ByVal termios() As Byte) As Integer
 
         Private Const O_RDWR As Integer = 2
         Private Const O_NOCTTY As Integer = &H100
+        Private Const O_NONBLOCK As Integer = &H800
+        Private Const TIOCMGET As Integer = &H5415
         Private Const POLLIN As Short = 1
+        Private Const EINTR As Integer = 4
+        Private Const EAGAIN As Integer = 11
 
         Private moSerial As System.IO.Ports.SerialPort
         Private mnTerminal As Integer = -1
 
         Public Sub New(ByVal i_sPortName As String, ByVal i_oSettings As PortSettings)
-            Try
+            Dim lsDevice As String = Port.DeviceName(i_sPortName)
+            Dim lnModemLines As Integer
+            If System.IO.File.Exists(lsDevice) Then mnTerminal = open(lsDevice, O_RDWR Or O_NOCTTY Or O_NONBLOCK)
+            ' A device that reports its modem lines is a serial line, for SerialPort.
+            If mnTerminal >= 0 AndAlso ioctl(mnTerminal, TIOCMGET, lnModemLines) = 0 Then
+                close(mnTerminal)
+                mnTerminal = -1
+            End If
+            If mnTerminal < 0 Then
                 moSerial = Port.OpenSerialPort(i_sPortName, i_oSettings)
-            Catch ex As System.IO.IOException When System.IO.File.Exists(Port.DeviceName(i_sPortName))
-                mnTerminal = open(Port.DeviceName(i_sPortName), O_RDWR Or O_NOCTTY)
-                If mnTerminal < 0 Then Throw
-            End Try
+            Else
+                ' Raw, as SerialPort would set a serial line: no line editing, echo or translation.
+                Dim laTermios(255) As Byte
+                tcgetattr(mnTerminal, laTermios)
+                cfmakeraw(laTermios)
+                tcsetattr(mnTerminal, 0, laTermios)
+            End If
         End Sub
 
         ''' <summary>
@@ -154,8 +173,10 @@ Namespace OpenNETCF.IO.Serial
         Public Function Read(ByVal i_aBuffer() As Byte) As Integer
             If moSerial IsNot Nothing Then Return moSerial.Read(i_aBuffer, 0, i_aBuffer.Length)
             Dim loPoll As New PollFd With {.fd = mnTerminal, .events = POLLIN}
-            If poll(loPoll, 1, 200) = 0 Then Throw New System.TimeoutException()
+            ' Nothing yet, or the wait was interrupted by a signal (EINTR) or found no data (EAGAIN).
+            If poll(loPoll, 1, 200) < 1 Then Throw New System.TimeoutException()
             Dim lnRead As Integer = read(mnTerminal, i_aBuffer, New System.IntPtr(i_aBuffer.Length)).ToInt32()
+            If lnRead < 0 AndAlso (System.Runtime.InteropServices.Marshal.GetLastWin32Error() = EINTR OrElse System.Runtime.InteropServices.Marshal.GetLastWin32Error() = EAGAIN) Then Throw New System.TimeoutException()
             If lnRead <= 0 Then Throw New System.IO.IOException("The device was closed.")
             Return lnRead
         End Function

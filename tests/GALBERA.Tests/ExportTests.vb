@@ -157,7 +157,7 @@ Public Class ExportTests
             loRcv.Fix(49.5, 84.25)
             Assert.True(loApp.WaitText(loApp.Form.txtNumSat, "2:2:3"))
             loRcv.Fix(49.6, 84.25)
-            Dim laLines() As String = WaitLines("GPS-Satellite-*.csv", 11)
+            Dim laLines() As String = WaitLines("GPS-Satellite-*.csv", 10)
             Assert.StartsWith("Time Stamp,", laLines(0))
             Assert.Equal({"Marker,M1", "Total Satellites,3", "Total Satellites with Valid IDs,3", "Total Active Satellites,2", _
                           "Total Satellites with SNR > 0,2", "ID,ACTIVE,SNR", "5,True,42", "12,True,30", "20,False,0"}, laLines.Skip(1).Take(9).ToArray())

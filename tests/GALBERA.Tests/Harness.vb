@@ -63,6 +63,7 @@ Public Class AppHost
 
     Public Form As GALBERA_Main
     Private moThread As Thread
+    Private moPosted As New List(Of IAsyncResult)
 
     Public Sub New()
         moThread = New Thread(Sub()
@@ -72,8 +73,9 @@ Public Class AppHost
         moThread.SetApartmentState(ApartmentState.STA)
         moThread.Start()
         Assert.True(WaitFor(Function() Form IsNot Nothing AndAlso Form.IsHandleCreated))
-        ' Timer1 lays out the form and sets the default view once, then turns itself off.
-        Assert.True(WaitFor(Function() UI(Function() Not Form.Timer1.Enabled)))
+        ' Form1_Load sets the title and starts Timer1, which lays out the form and sets the default
+        ' view once, then turns itself off.
+        Assert.True(WaitFor(Function() UI(Function() Form.Text <> "" AndAlso Not Form.Timer1.Enabled)))
     End Sub
 
     Public Function UI(Of T)(ByVal i_fFunction As Func(Of T)) As T
@@ -88,7 +90,7 @@ Public Class AppHost
     ''' For a click that opens a modal dialog: queued, so the test thread goes on.
     ''' </summary>
     Public Sub Post(ByVal i_oAction As Action)
-        Form.BeginInvoke(i_oAction)
+        moPosted.Add(Form.BeginInvoke(i_oAction))
     End Sub
 
     Public Function Dialog(Of T As Form)() As T
@@ -102,12 +104,11 @@ Public Class AppHost
     End Function
 
     ''' <summary>
-    ''' Waits until only the main form is open and the click that opened the dialog has returned.
+    ''' Waits until every click posted has returned, dialogs and all.
     ''' </summary>
     Public Sub WaitClosed()
-        Assert.True(WaitFor(Function() UI(Function() Application.OpenForms.Cast(Of Form)().Count(Function(f) Not f.IsDisposed AndAlso f.Visible)) = 1))
-        UI(Sub()
-           End Sub)
+        Assert.True(WaitFor(Function() moPosted.All(Function(r) r.IsCompleted)))
+        moPosted.Clear()
     End Sub
 
     ''' <summary>
@@ -120,7 +121,8 @@ Public Class AppHost
                                 Return loBox IsNot Nothing
                             End Function), "no message box")
         Dim lsText As String = CStr(GetField(loBox, "msgbox_text"))
-        UI(Sub() loBox.Close())
+        Dim laButtons() As Button = CType(GetField(loBox, "buttons"), Button())
+        UI(Sub() laButtons.First(Function(b) b IsNot Nothing).PerformClick())
         Return lsText
     End Function
 
@@ -150,8 +152,9 @@ Public Class AppHost
     ''' </summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         If moThread.IsAlive Then
+            WaitFor(Function() moPosted.All(Function(r) r.IsCompleted))
             Post(Sub() Form.mnuExit.PerformClick())
-            moThread.Join(20000)
+            Assert.True(moThread.Join(20000), "the program did not close")
         End If
     End Sub
 

@@ -62,6 +62,14 @@ Public Class MapTests
         Process.Start("xdotool", "windowfocus --sync " & lnWindow & " key " & i_sKey).WaitForExit()
     End Sub
 
+    ''' <summary>
+    ''' A mouse drag with the left button, in the window's own coordinates.
+    ''' </summary>
+    Private Shared Sub Drag(ByVal i_nWindow As Long, ByVal i_nX1 As Integer, ByVal i_nY1 As Integer, ByVal i_nX2 As Integer, ByVal i_nY2 As Integer)
+        Process.Start("xdotool", "mousemove --sync --window " & i_nWindow & " " & i_nX1 & " " & i_nY1 & " mousedown 1 sleep 0.2 mousemove --sync --window " _
+                      & i_nWindow & " " & i_nX2 & " " & i_nY2 & " sleep 0.2 mouseup 1 sleep 0.2").WaitForExit()
+    End Sub
+
     <Fact>
     Public Sub RefreshMapShowsMapAndChecksItsMistakes()
         Dim loServer As MapServer = Server()
@@ -174,10 +182,10 @@ Public Class MapTests
             Assert.True(WaitFor(Function() CInt(GetField(loForm, "mnOffsetX")) = lnX + 5 AndAlso CInt(GetField(loForm, "mnOffsetY")) = lnY - 5))
 
             Dim lnPicture As Long = loApp.UI(Function() loForm.PictureBox1.Handle.ToInt64())
-            Process.Start("xdotool", "mousemove --window " & lnPicture & " 100 100 mousedown 1 mousemove --window " & lnPicture & " 80 90 mouseup 1").WaitForExit()
+            Drag(lnPicture, 100, 100, 80, 90)
             Assert.True(WaitFor(Function() CInt(GetField(loForm, "mnOffsetX")) = lnX + 25 AndAlso CInt(GetField(loForm, "mnOffsetY")) = lnY + 5))
             For lnDrag As Integer = 1 To 3
-                Process.Start("xdotool", "mousemove --window " & lnPicture & " 10 10 mousedown 1 mousemove --window " & lnPicture & " 310 310 mouseup 1").WaitForExit()
+                Drag(lnPicture, 10, 10, 310, 310)
             Next
             Assert.True(WaitFor(Function() CInt(GetField(loForm, "mnOffsetX")) = 0 AndAlso CInt(GetField(loForm, "mnOffsetY")) = 0))
         End Using

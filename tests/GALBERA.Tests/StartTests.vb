@@ -47,6 +47,7 @@ Public Class StartTests
             Dim loHelp As fGALBERA_Help = loApp.Dialog(Of fGALBERA_Help)()
             Assert.Contains("F5", loApp.UI(Function() loHelp.lblKeys.Text))
             loApp.UI(Sub() loHelp.cmdClose.PerformClick())
+            loApp.WaitClosed()
 
             loApp.Post(Sub() loApp.Form.mnuAbout.PerformClick())
             Dim loAbout As fAbout = loApp.Dialog(Of fAbout)()
