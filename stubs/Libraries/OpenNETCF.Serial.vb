@@ -173,10 +173,11 @@ Namespace OpenNETCF.IO.Serial
         Public Function Read(ByVal i_aBuffer() As Byte) As Integer
             If moSerial IsNot Nothing Then Return moSerial.Read(i_aBuffer, 0, i_aBuffer.Length)
             Dim loPoll As New PollFd With {.fd = mnTerminal, .events = POLLIN}
-            ' Nothing yet, or the wait was interrupted by a signal (EINTR) or found no data (EAGAIN).
+            ' Nothing within 200 ms, or the wait was cut short by a signal: the caller tries again.
             If poll(loPoll, 1, 200) < 1 Then Throw New System.TimeoutException()
             Dim lnRead As Integer = read(mnTerminal, i_aBuffer, New System.IntPtr(i_aBuffer.Length)).ToInt32()
-            If lnRead < 0 AndAlso (System.Runtime.InteropServices.Marshal.GetLastWin32Error() = EINTR OrElse System.Runtime.InteropServices.Marshal.GetLastWin32Error() = EAGAIN) Then Throw New System.TimeoutException()
+            Dim lnError As Integer = System.Runtime.InteropServices.Marshal.GetLastWin32Error()
+            If lnRead < 0 AndAlso (lnError = EINTR OrElse lnError = EAGAIN) Then Throw New System.TimeoutException()
             If lnRead <= 0 Then Throw New System.IO.IOException("The device was closed.")
             Return lnRead
         End Function
