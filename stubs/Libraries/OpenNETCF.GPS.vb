@@ -126,7 +126,6 @@ Namespace OpenNETCF.IO.Serial.GPS
         Private mdHdop As Decimal
         Private mdVdop As Decimal
 
-        Private meState As States = States.Closed
         Private moSerial As SerialDevice
         Private moThread As System.Threading.Thread
         Private mbolStopping As Boolean
@@ -181,7 +180,6 @@ Namespace OpenNETCF.IO.Serial.GPS
             moThread = Nothing
             ClosePort()
             SetState(States.Closing)
-            meState = States.Closed
         End Sub
 
         Public Sub SendGpsMessage(ByVal i_sMessage As String)
@@ -194,7 +192,6 @@ Namespace OpenNETCF.IO.Serial.GPS
         End Sub
 
         Private Sub SetState(ByVal i_eState As States)
-            meState = i_eState
             RaiseEvent GpsCommState(Me, New GpsCommStateEventArgs(i_eState))
         End Sub
 

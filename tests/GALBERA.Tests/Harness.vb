@@ -200,7 +200,7 @@ Public Class Receiver
     ''' Sends "$BODY*hh" with its checksum.
     ''' </summary>
     Public Sub Send(ByVal i_sBody As String)
-        SendRaw("$" & i_sBody & "*" & Checksum(i_sBody) & vbCrLf)
+        SendBytes(System.Text.Encoding.ASCII.GetBytes("$" & i_sBody & "*" & Checksum(i_sBody) & vbCrLf))
     End Sub
 
     Public Shared Function Checksum(ByVal i_sBody As String) As String
@@ -210,10 +210,6 @@ Public Class Receiver
         Next
         Return lnSum.ToString("X2")
     End Function
-
-    Public Sub SendRaw(ByVal i_sText As String)
-        SendBytes(Text.Encoding.ASCII.GetBytes(i_sText))
-    End Sub
 
     Public Sub SendBytes(ByVal i_aBytes() As Byte)
         moOut.Write(i_aBytes, 0, i_aBytes.Length)
