@@ -65,7 +65,7 @@ Partial Class GALBERA_Main
             Case GALBERA_Options.eExportType.eExportType_File
                 ' Each start makes a new file because the name carries the start time, for example
                 ' "\Flash Disk\GPS-20240101093000.txt".
-                msExportFile = Me.GetExportLocation & "\GPS-" & Format(Now, "yyyyMMddhhmmss") & ".txt"
+                msExportFile = Me.GetExportLocation & "\GPS-" & Format(Now, "yyyyMMddHHmmss") & ".txt"
 
             Case GALBERA_Options.eExportType.eExportType_TCP
                 ' handle startup
@@ -77,9 +77,9 @@ Partial Class GALBERA_Main
                 moServer = Nothing
             Case GALBERA_Options.eExportType.eExportType_FileKML
                 Me.msKMLSatteliteInformation = ""
-                msExportFile = Me.GetExportLocation & "\GPS-" & Format(Now, "yyyyMMddhhmmss") & ".kml"
+                msExportFile = Me.GetExportLocation & "\GPS-" & Format(Now, "yyyyMMddHHmmss") & ".kml"
             Case GALBERA_Options.eExportType.eExportType_Satellite
-                msExportFile = Me.GetExportLocation & "\GPS-Satellite-" & Format(Now, "yyyyMMddhhmmss") & ".csv"
+                msExportFile = Me.GetExportLocation & "\GPS-Satellite-" & Format(Now, "yyyyMMddHHmmss") & ".csv"
         End Select
 
     End Sub
@@ -258,7 +258,7 @@ CleanUp:
                 End Try
 
                 oFile.WriteLine(Me.msCurrentMarker _
-                & "," & Format(Now, "yyyyMMddhhmmss") _
+                & "," & Format(Now, "yyyyMMddHHmmss") _
                 & "," & Me.pdCurrentExportLong _
                 & "," & Me.pdCurrentExportLat _
                 & "," & pdCurrentExportAlt)
@@ -304,7 +304,7 @@ CleanUp:
 
 
                     moServer.Send(sID _
-                     & "," & Format(Now, "yyyyMMddhhmmss") _
+                     & "," & Format(Now, "yyyyMMddHHmmss") _
                      & "," & pdCurrentExportLong _
                      & "," & pdCurrentExportLat _
                      & "," & pdCurrentExportAlt _
@@ -346,9 +346,9 @@ CleanUp:
                 If oFile IsNot Nothing Then
                     oFile.WriteLine("<Placemark>")
                     If Me.msCurrentMarker <> "" Then
-                        oFile.WriteLine("<name>" & msCurrentMarker & "-" & Format(Now, "yyyyMMddhhmmss") & "</name>")
+                        oFile.WriteLine("<name>" & msCurrentMarker & "-" & Format(Now, "yyyyMMddHHmmss") & "</name>")
                     Else
-                        oFile.WriteLine("<name>" & Format(Now, "yyyyMMddhhmmss") & "</name>")
+                        oFile.WriteLine("<name>" & Format(Now, "yyyyMMddHHmmss") & "</name>")
                     End If
                     ' msKMLSatteliteInformation is emptied in ExportStart and embedded as it
                     ' stands; it is not escaped for XML.
@@ -391,7 +391,7 @@ CleanUp:
                 Dim oLast As UpdateSatellite = moLastSatUpdate
 
                 If oLast IsNot Nothing Then
-                    sHead = "Time Stamp," & Format(Now, "MMMM dd yyyy hh:mm:ss") & vbNewLine
+                    sHead = "Time Stamp," & Format(Now, "MMMM dd yyyy HH:mm:ss") & vbNewLine
                     sHead = sHead & "Marker," & Me.msCurrentMarker & vbNewLine
 
 
@@ -484,7 +484,7 @@ CleanUp:
                 ListBox1.Items.RemoveAt(ListBox1.Items.Count - 1)
             End If
             If moOptions.pbExportLog AndAlso moFileLog IsNot Nothing Then
-                moFileLog.WriteLine("<" & Format(Now, "yyyyMMddhhmmss") & ">" & i_sMessage)
+                moFileLog.WriteLine("<" & Format(Now, "yyyyMMddHHmmss") & ">" & i_sMessage)
             End If
         Catch ex As Exception
 

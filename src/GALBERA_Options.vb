@@ -194,6 +194,8 @@ Public Class GALBERA_Options
 					psExportIP = loToks(1).Trim()
 				ElseIf lsName = "ExportPort".ToUpper Then
 					pnExportPort = CLng(loToks(1).Trim())
+				ElseIf lsName = "ExportIPID".ToUpper Then
+					psExportIPID = loToks(1).Trim()
 				ElseIf lsName = "ComPort".ToUpper Then
 					pnComPort = CLng(loToks(1).Trim())
 				ElseIf lsName = "MapZoomLevel".ToUpper Then

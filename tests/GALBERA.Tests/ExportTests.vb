@@ -31,9 +31,37 @@ Public Class ExportTests
         Return laLines
     End Function
 
+    ''' <summary>
+    ''' Runs the action with the local time at about 15:00, as a program started with TZ set sees it.
+    ''' </summary>
+    Private Shared Sub AfterNoon(ByVal i_oAction As Action)
+        Dim lnOffset As Integer = 15 - Date.UtcNow.Hour
+        If lnOffset > 14 Then lnOffset -= 24
+        ' Etc/GMT-n is n hours east of UTC.
+        Environment.SetEnvironmentVariable("TZ", "Etc/GMT" & If(lnOffset > 0, "-", "+") & Math.Abs(lnOffset))
+        TimeZoneInfo.ClearCachedData()
+        Try
+            i_oAction()
+        Finally
+            Environment.SetEnvironmentVariable("TZ", Nothing)
+            TimeZoneInfo.ClearCachedData()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A yyyyMMddHHmmss stamp written within the last minutes.
+    ''' </summary>
+    Private Shared Sub AssertRecent(ByVal i_sStamp As String)
+        Assert.InRange((Now - Date.ParseExact(i_sStamp, "yyyyMMddHHmmss", Nothing)).TotalMinutes, 0, 5)
+    End Sub
+
     <Fact>
     Public Sub FileDistanceWritesHeaderOnceAndOneRowPerMove()
         Settings("ExportType = 1", "ExportPeriod = 0", "ExportPerionLogitude = 0.001", "ExportPerionLatitude = 0.001")
+        AfterNoon(Sub() FileDistanceExport())
+    End Sub
+
+    Private Shared Sub FileDistanceExport()
         Using loRcv As New Receiver(3), loApp As New AppHost()
             Assert.True(loApp.StartGps())
             loRcv.Fix(49.5, 84.25)
@@ -47,6 +75,9 @@ Public Class ExportTests
             Assert.Equal("Marker,Time,Longitude,Latitude,Alt", laLines(0))
             Assert.Matches("^M1,\d{14},-84\.2500,49\.5000,100$", laLines(1))
             Assert.Matches("^M1,\d{14},-84\.2500,49\.5100,120$", laLines(2))
+            ' The file name and the Time column carry the 24-hour hour.
+            AssertRecent(Path.GetFileName(ExportFiles("GPS-*.txt").Single()).Substring(4, 14))
+            AssertRecent(laLines(2).Split(","c)(1))
             StopGps(loApp)
 
             Thread.Sleep(1100)
@@ -170,7 +201,7 @@ Public Class ExportTests
         loFree.Start()
         Dim lnPort As Integer = CType(loFree.LocalEndpoint, IPEndPoint).Port
         loFree.Stop()
-        Settings("ExportType = 2", "ExportPeriod = 0", "ExportIP = 127.0.0.1", "ExportPort = " & lnPort, "ExportIPID = GALBERA")
+        Settings("ExportType = 2", "ExportPeriod = 0", "ExportIP = 127.0.0.1", "ExportPort = " & lnPort, "ExportIPID = UNIT7")
         Using loRcv As New Receiver(3), loApp As New AppHost()
             Assert.True(loApp.StartGps())
             loRcv.Fix(49.5, 84.25)
@@ -183,7 +214,7 @@ Public Class ExportTests
                 Using loClient As TcpClient = loListener.AcceptTcpClient()
                     Dim laBuffer(255) As Byte
                     Dim lnRead As Integer = loClient.GetStream().Read(laBuffer, 0, laBuffer.Length)
-                    Assert.Matches("^GALBERA,,\d{14},-84\.2500,49\.6000,120,M1$", System.Text.Encoding.ASCII.GetString(laBuffer, 0, lnRead))
+                    Assert.Matches("^UNIT7,,\d{14},-84\.2500,49\.6000,120,M1$", System.Text.Encoding.ASCII.GetString(laBuffer, 0, lnRead))
                 End Using
             Finally
                 loListener.Stop()

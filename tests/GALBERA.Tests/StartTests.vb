@@ -29,6 +29,7 @@ Public Class StartTests
             loApp.Post(Sub() loApp.Form.mnuOptions.PerformClick())
             loOptions = loApp.Dialog(Of fGALBERA_Options)()
             loApp.UI(Sub() loOptions.cboSpeedUnits.SelectedIndex = 2)
+            loApp.UI(Sub() loOptions.txtExportIPID.Text = "UNIT7")
             loApp.UI(Sub() loOptions.cmdOK.PerformClick())
             Assert.True(loApp.WaitText(loApp.Form.lblSpeed, "Speed(knots):"))
 
@@ -37,6 +38,17 @@ Public Class StartTests
         Dim laLines() As String = File.ReadAllLines(SettingsFile)
         Assert.Contains("SpeedUnits = 2", laLines)
         Assert.Contains("ComPort = 7", laLines)
+        Assert.Contains("ExportIPID = UNIT7", laLines)
+
+        ' Every saved setting is read back at the next start.
+        Using loApp As New AppHost()
+            loApp.Post(Sub() loApp.Form.mnuOptions.PerformClick())
+            Dim loOptions As fGALBERA_Options = loApp.Dialog(Of fGALBERA_Options)()
+            Assert.Equal("UNIT7", loApp.UI(Function() loOptions.txtExportIPID.Text))
+            loApp.UI(Sub() loOptions.cmdCancel.PerformClick())
+            loApp.WaitClosed()
+        End Using
+        Assert.Equal(laLines, File.ReadAllLines(SettingsFile))
     End Sub
 
     <Fact>
