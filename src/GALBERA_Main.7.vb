@@ -649,6 +649,7 @@ CleanUp:
 
     Private Sub ResetOffsets(ByVal i_oLargeBitmap As Bitmap)
         Me.mbolIsDragging = False
+        If i_oLargeBitmap Is Nothing Then Return
         ' This centres the window using the same limit DrawMapImage clamps to; the maximum offset
         ' halved.
         Me.mnOffsetX = (i_oLargeBitmap.Width - (Me.mdZoomDeltaX * (4 - Me.mnZoomIndex)) - Me.PictureBox1.Width) / 2

@@ -174,6 +174,7 @@ Partial Public Class GALBERA_Main
         lnResult(6) = 28    '1C
         lnResult(7) = 90    '5A
 
+        If moGPS Is Nothing Then Exit Sub
         moGPS.SendGpsMessage(lnResult)
     End Sub
 

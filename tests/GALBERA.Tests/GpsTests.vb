@@ -148,6 +148,8 @@ Public Class GpsTests
     Public Sub QuerySbasSendsUbxQueryAndLogsReplies()
         WriteSettings("ComPort = 3")
         Using loRcv As New Receiver(3), loApp As New AppHost()
+            ' With the GPS stopped there is nothing to send to.
+            loApp.UI(Sub() loApp.Form.mnuAntarisQuerySBAS.PerformClick())
             Assert.True(loApp.StartGps())
             loApp.UI(Sub() loApp.Form.mnuAntarisQuerySBAS.PerformClick())
             Assert.Equal("B5-62-06-16-00-00-1C-5A", Hex(loRcv.Received()))

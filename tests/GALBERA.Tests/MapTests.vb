@@ -192,6 +192,21 @@ Public Class MapTests
     End Sub
 
     <Fact>
+    Public Sub ZoomWithNoMapChangesOnlyTheStep()
+        Server()
+        WriteSettings("ComPort = 3", "DefaultView = 1")
+        Using loRcv As New Receiver(3), loApp As New AppHost()
+            Dim loForm As GALBERA_Main = loApp.Form
+            loApp.UI(Sub() loForm.mnuZoomOut.PerformClick())
+            PressKey(loApp, "F3")
+            Assert.True(WaitFor(Function() CInt(GetField(loForm, "mnZoomIndex")) = 2))
+            Assert.Null(loApp.UI(Function() loForm.PictureBox1.Image))
+            LoadMap(loApp, loRcv)
+            Assert.Equal(2, CInt(GetField(loForm, "mnZoomIndex")))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AutoMapLoadsMapOnlyForMovedFix()
         Dim loServer As MapServer = Server()
         WriteSettings("ComPort = 3", "DefaultView = 1", "AutoMap = True")
