@@ -251,8 +251,9 @@ Partial Public Class GALBERA_Main
         ' above it still works.
         If i_nSNR <= 0 Then Return 1
 
-        'Figure out how big the available area now is.
-        lnDiffheight = pnSatalite.Height - (lblSatNum1.Height * 2 + 5)
+        'Figure out how big the available area now is: between the <- and -> buttons and the ID
+        ' labels, less the SNR label and the 2 pixel gaps above and below the bar.
+        lnDiffheight = lblSatNum1.Top - (cmdSatAdd.Top + cmdSatAdd.Height) - (lblSatSNR1.Height + 4)
 
         'Figure out the Pixel number per scale % (Scale is out of 100)
         lnDiffPercent = i_nSNR / 99
@@ -280,9 +281,9 @@ Partial Public Class GALBERA_Main
 
         meFormStartColor = Me.BackColor
 
-        ' The options take the map picture size at load time, before PlaceFormObjects may resize
-        ' PictureBox1.
-        moOptions = New GALBERA_Options(PictureBox1.Width, PictureBox1.Height)
+        ' The default map size is the screen's working area, which the map picture, laid out later
+        ' by PlaceFormObjects, never exceeds.
+        moOptions = New GALBERA_Options(Screen.PrimaryScreen.WorkingArea.Width, Screen.PrimaryScreen.WorkingArea.Height)
         NumericUpDown1.Value = CDec(moOptions.pnComPort)
 
         UpdateSpeedLabel()
@@ -583,12 +584,15 @@ Partial Public Class GALBERA_Main
     End Sub
     Private Sub PlaceFormObjects()
 
+        ' The views fill the client area on a desktop and the whole form on Windows CE.
+        Dim loArea As System.Drawing.Size = Me.ClientSize
         'Determin if we are in Maximized mode,
         If IsWinCE() Then
             ' On Windows CE the form is maximized and the top 24 pixels are left clear. Another 25
             ' pixels are kept free at the bottom of the debug panel.
             Me.WindowState = FormWindowState.Maximized
             pnStartStop.Top = 24
+            loArea = Me.Size
 
         Else
             Me.WindowState = FormWindowState.Normal
@@ -596,17 +600,17 @@ Partial Public Class GALBERA_Main
             pnStartStop.Top = 0
         End If
         pnStartStop.Left = 0
-        pnStartStop.Width = Me.Width
+        pnStartStop.Width = loArea.Width
         pnGPSControls.Top = pnStartStop.Top + pnStartStop.Height
-        pnGPSControls.Left = CInt((Me.Width - pnGPSControls.Width) / 2)
+        pnGPSControls.Left = CInt((loArea.Width - pnGPSControls.Width) / 2)
 
         pnDebug.Left = 0
         pnDebug.Top = pnGPSControls.Top + pnGPSControls.Height
-        pnDebug.Width = Me.Width - (2 * pnDebug.Left)
+        pnDebug.Width = loArea.Width - (2 * pnDebug.Left)
         If IsWinCE() Then
-            pnDebug.Height = Me.Height - pnDebug.Top - 25
+            pnDebug.Height = loArea.Height - pnDebug.Top - 25
         Else
-            pnDebug.Height = Me.Height - pnDebug.Top
+            pnDebug.Height = loArea.Height - pnDebug.Top
         End If
 
         'Take up the entire debug form
@@ -628,6 +632,11 @@ Partial Public Class GALBERA_Main
         pnSatalite.Height = pnDebug.Height
         pnSatalite.Top = pnDebug.Top
         pnSatalite.Left = pnDebug.Left
+        ' The ID labels go to the bottom of the panel, 4 pixels clear as in the designer, and
+        ' the bars grow upward from them.
+        For Each loControl As Control In pnSatalite.Controls
+            If loControl.Name.StartsWith("lblSatNum") Then loControl.Top = pnSatalite.Height - loControl.Height - 4
+        Next
 
         '***************************************************
         pnSatalitePOS.BackColor = Me.BackColor

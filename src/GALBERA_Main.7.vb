@@ -501,9 +501,6 @@ CleanUp:
         If Me.moInvoker IsNot Nothing Then
             Me.moInvoker.Invoke(AddressOf Me.AddDebug, Me, New UpdateDebug("Error:" & sError))
         End If
-        ' Clearing moMapquest lets ManualRefreshMap start a new request; while it is set, a load
-        ' counts as in progress.
-        Me.moMapquest = Nothing
     End Sub
 
     Private Sub moMapquest_MapRetrieveStart() Handles moMapquest.MapRetrieveStart

@@ -73,9 +73,9 @@ Partial Public Class GALBERA_Main
         ' Disabled first so the layout below runs only once.
         Timer1.Enabled = False
 
-        ' Sized to the screen's working area before the controls are placed and the default view
-        ' is applied.
-        Me.ClientSize = New System.Drawing.Size(System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Width, System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Height)
+        ' The whole window is placed on the screen's working area before the controls are placed
+        ' and the default view is applied.
+        Me.Bounds = System.Windows.Forms.Screen.PrimaryScreen.WorkingArea
 
         Me.PlaceFormObjects()
         Me.SetFormView(moOptions.pnDefaultView)

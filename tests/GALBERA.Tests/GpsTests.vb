@@ -99,6 +99,12 @@ Public Class GpsTests
             Assert.Equal("12", loApp.UI(Function() loForm.lblSatNum1.Text))
             loApp.UI(Sub() loForm.cmdSatAdd.PerformClick())
             Assert.Equal("5", loApp.UI(Function() loForm.lblSatNum1.Text))
+
+            ' The tallest bar and its SNR lie in the panel below the buttons, the ID under the bar.
+            loRcv.Send("GPGSV,1,1,01,05,45,090,99")
+            Assert.True(loApp.WaitText(loForm.lblSatSNR1, "99"))
+            Assert.True(loApp.UI(Function() loForm.lblSatSNR1.Top >= loForm.cmdSatAdd.Bottom AndAlso loForm.lblSatSNR1.Bottom <= loForm.pnStrength1.Top _
+                                     AndAlso loForm.pnStrength1.Bottom <= loForm.lblSatNum1.Top AndAlso loForm.lblSatNum1.Bottom <= loForm.pnSatalite.Height))
         End Using
     End Sub
 

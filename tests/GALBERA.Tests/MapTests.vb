@@ -92,6 +92,13 @@ Public Class MapTests
             Assert.True(WaitFor(Function() loApp.UI(Function() loForm.PictureBox1.Image IsNot Nothing)))
             Assert.False(loApp.UI(Function() loForm.atxMapStatus.Visible))
             Assert.Equal(laMapFiles, Directory.GetFiles("/", "map_*.gif"))
+            ' With the default map size the map covers the picture, its centre mark in the middle.
+            Assert.True(loApp.UI(Function()
+                                     Dim loPicture As Bitmap = CType(loForm.PictureBox1.Image, Bitmap)
+                                     Dim loCentre As Color = loPicture.GetPixel(loPicture.Width \ 2, loPicture.Height \ 2)
+                                     Return loPicture.GetPixel(0, 0).A = 255 AndAlso loPicture.GetPixel(loPicture.Width - 1, loPicture.Height - 1).A = 255 _
+                                         AndAlso loCentre.R > 200 AndAlso loCentre.G < 50
+                                 End Function))
             Dim laFirst() As Byte = MapBytes(loApp)
 
             loServer.pnDelay = 0
@@ -105,7 +112,9 @@ Public Class MapTests
             Try
                 loApp.UI(Sub() loForm.mnuRefreshMap.PerformClick())
                 Assert.True(loApp.WaitLog("Error:\map_"))
-                Thread.Sleep(1500)
+                ' A failed load ends as a loaded one does.
+                Assert.True(WaitFor(Function() LogCount(loApp, "Map Load Time") = 3))
+                Assert.False(loApp.UI(Function() loForm.atxMapStatus.Visible))
             Finally
                 loServer.Start()
             End Try
@@ -141,6 +150,7 @@ Public Class MapTests
             Assert.True(WaitFor(Function() loApp.UI(Function() loForm.atxMapStatus.Visible)))
             loApp.UI(Sub() loForm.mnuAbortLoad.PerformClick())
             Assert.True(WaitFor(Function() GetField(loForm, "_moMapquest") Is Nothing))
+            Assert.False(loApp.UI(Function() loForm.atxMapStatus.Visible))
             Thread.Sleep(3500)
             Assert.Null(loApp.UI(Function() loForm.PictureBox1.Image))
 

@@ -4,12 +4,16 @@
 Public Class StartTests
 
     <Fact>
-    Public Sub StartsWithTitleAndDefaultViewFromSettings()
+    Public Sub StartsOnScreenWithTitleAndDefaultViewFromSettings()
         WriteSettings("DefaultView = 2")
         Using loApp As New AppHost()
-            Assert.Equal("GALBERA v1.0", loApp.UI(Function() loApp.Form.Text))
-            Assert.True(loApp.UI(Function() loApp.Form.pnSatalite.Visible AndAlso loApp.Form.mnuSatalite.Checked))
-            Assert.False(loApp.UI(Function() loApp.Form.pnDebug.Visible))
+            Dim loForm As GALBERA_Main = loApp.Form
+            Assert.Equal("GALBERA v1.0", loApp.UI(Function() loForm.Text))
+            Assert.True(loApp.UI(Function() loForm.pnSatalite.Visible AndAlso loForm.mnuSatalite.Checked))
+            Assert.False(loApp.UI(Function() loForm.pnDebug.Visible))
+            ' The window lies on the screen and the views, with the map's progress bar, in its client area.
+            Assert.True(loApp.UI(Function() Screen.PrimaryScreen.WorkingArea.Contains(loForm.Bounds) AndAlso loForm.ClientRectangle.Contains(loForm.pnMap.Bounds) _
+                                     AndAlso loForm.ClientRectangle.Contains(loForm.pnSatalitePOS.Bounds) AndAlso loForm.pnMap.ClientRectangle.Contains(loForm.atxMapStatus.Bounds)))
         End Using
     End Sub
 
