@@ -123,9 +123,9 @@ Partial Public Class GALBERA_Main
         ExportStartLog()
 
         'Set GPS Properties
-        If NumericUpDown1.Value > 10 Then
-            ' Port numbers above 10 use the device path form: 12 gives "\$device\COM12" and 3
-            ' gives "COM3:". A value of exactly 10 gives "COM10:".
+        If NumericUpDown1.Value > 9 Then
+            ' The short form takes one digit, so port numbers from 10 use the device path form:
+            ' 12 gives "\$device\COM12" and 3 gives "COM3:".
             oPort = "\$device\COM" & NumericUpDown1.Value
         Else
             oPort = "COM" & NumericUpDown1.Value & ":"

@@ -379,9 +379,9 @@ Partial Public Class GALBERA_Main
         Dim lstBytes As String
         Dim lnRet As Integer
 
-        loSerial = New OpenNETCF.IO.Serial.Port("COM5:")
+        loSerial = New OpenNETCF.IO.Serial.Port("COM" & NumericUpDown1.Value & ":")
         loSerial.Settings.BaudRate = CType(moOptions.pnBuadRate, OpenNETCF.IO.Serial.BaudRates)
-        loSerial.Settings.ByteSize = CByte(NumericUpDown1.Value)
+        loSerial.Settings.ByteSize = CByte(moOptions.pnByteSize)
         loSerial.Settings.Parity = OpenNETCF.IO.Serial.Parity.None
         loSerial.Settings.StopBits = OpenNETCF.IO.Serial.StopBits.One
         loSerial.Open()
@@ -782,6 +782,8 @@ Partial Public Class GALBERA_Main
 
         PDSat = New Pen(Color.LightGoldenrodYellow)
         PDSatActive = New Pen(Color.LightGreen)
+        Dim loFont As New Font("Verdana", 8, FontStyle.Regular)
+        Dim loBrush As New SolidBrush(Color.Black)
 
         ' Positions come from moSatelites, not from moUpdateSat. moUpdateSat only decides whether
         ' anything is drawn at all.
@@ -802,8 +804,15 @@ Partial Public Class GALBERA_Main
                 ctr.DrawRectangle(PDSat, lnX, lnY, 4, 4)
             End If
 
-            ctr.DrawString(loSAT.ID.ToString, New Font("Verdana", 8, FontStyle.Regular), New SolidBrush(Color.Black), CSng(lnX + 5), CSng(lnY + 5))
+            ctr.DrawString(loSAT.ID.ToString, loFont, loBrush, CSng(lnX + 5), CSng(lnY + 5))
         Next loSAT
+
+        ' The drawing objects are made on each paint, so each paint releases them.
+        loFont.Dispose()
+        loBrush.Dispose()
+        loGraythings.Dispose()
+        PDSat.Dispose()
+        PDSatActive.Dispose()
 
     End Sub
 #End Region 'Moving Between Forms

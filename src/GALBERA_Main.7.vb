@@ -346,7 +346,8 @@ CleanUp:
                 If oFile IsNot Nothing Then
                     oFile.WriteLine("<Placemark>")
                     If Me.msCurrentMarker <> "" Then
-                        oFile.WriteLine("<name>" & msCurrentMarker & "-" & Format(Now, "yyyyMMddHHmmss") & "</name>")
+                        ' The marker is the user's text, so it is escaped for XML.
+                        oFile.WriteLine("<name>" & System.Security.SecurityElement.Escape(msCurrentMarker) & "-" & Format(Now, "yyyyMMddHHmmss") & "</name>")
                     Else
                         oFile.WriteLine("<name>" & Format(Now, "yyyyMMddHHmmss") & "</name>")
                     End If
@@ -570,6 +571,8 @@ CleanUp:
         Me.mdZoomDeltaY = (omapBMP.Height - Me.PictureBox1.Height) / 4
         Me.ResetOffsets(omapBMP)
 
+        ' The picture box shows moBmpZoom, so the map it replaces can be released.
+        If moLargeMapBitmap IsNot Nothing Then moLargeMapBitmap.Dispose()
         moLargeMapBitmap = omapBMP
         DrawMapImage()
 
@@ -603,9 +606,11 @@ CleanUp:
         End If
 
         moMapquest = New YahooMap
+        ' The text boxes show the position in the device's culture; it is read back as numbers so
+        ' the map service gets decimal points.
         Dim olExists As Boolean = _
-            moMapquest.RequestNewMapASync(Me.txtLongitude.Text, Me.txtLatitude.Text, _
-                CStr(Me.moOptions.pnMapZoomLevel), CStr(Me.moOptions.pnMapWidth), CStr(Me.moOptions.pnMapHeight))
+            moMapquest.RequestNewMapASync(CDbl(Me.txtLongitude.Text), CDbl(Me.txtLatitude.Text), _
+                Me.moOptions.pnMapZoomLevel, Me.moOptions.pnMapWidth, Me.moOptions.pnMapHeight)
         If olExists = False AndAlso Me.moInvoker IsNot Nothing Then
             Me.moInvoker.Invoke(AddressOf Me.AddDebug, Me, New UpdateDebug("Error refreshing map"))
         End If

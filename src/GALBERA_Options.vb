@@ -179,9 +179,9 @@ Public Class GALBERA_Options
 		Do Until lsLine Is Nothing
 			If lsLine <> "" Then
 
-				' Only the text between the first and second "=" is used, so a value containing
-				' "=", such as a marker, is cut short.
-				Dim loToks() As String = Split(lsLine, "=")
+				' The line is split at the first "=" only, so a value containing "=", such as a
+				' marker, is kept whole.
+				Dim loToks() As String = Split(lsLine, "=", 2)
 				' Keys match case-insensitively and ignore surrounding spaces. The "[Settings]"
 				' header and unknown keys match no branch and are skipped.
 				Dim lsName As String = loToks(0).Trim().ToUpper()

@@ -200,6 +200,8 @@ Module GeneralLib
                         Return Platform.WinCE3
                     Case 4
                         Return Platform.WinCE4
+                    Case 5
+                        Return Platform.WinCE5
                     Case Else
                         Return Platform.Unknown
                 End Select
@@ -269,9 +271,9 @@ Module GeneralLib
         Dim lnSecurity As Integer = 0
         'Create a MUTEX return if it already exists
         CreateMutex(lnSecurity, 1, i_sUniqID)
-        ' Must follow CreateMutex directly, because any API call in between can replace the last
-        ' error.
-        If GetLastError() = ERROR_ALREADY_EXISTS Then
+        ' The last error is the one the runtime kept from CreateMutex itself, as a separate call
+        ' to GetLastError may see it replaced.
+        If Marshal.GetLastWin32Error() = ERROR_ALREADY_EXISTS Then
             Return True
         Else
             Return False
@@ -446,8 +448,8 @@ Module GeneralLib
             lsTemp1 = i_sFile.Substring(0, lnStart - 1)
             lsTemp2 = i_sFile.Substring(lnEnd)
             i_sFile = lsTemp1 & lsReplacement & lsTemp2
-            ' The search resumes at the old end position in the rewritten text.
-            lnStart = InStr(lnEnd, i_sFile, lsVariable)
+            ' The search resumes just past the inserted value in the rewritten text.
+            lnStart = InStr(lnStart + lsReplacement.Length, i_sFile, lsVariable)
         End While
 
         Return i_sFile

@@ -36,9 +36,10 @@ Public Class MapquestMap
     End Sub
 
     Public Function RequestNewMapASync(ByVal i_dblLong As Double, ByVal i_dblLat As Double, ByVal i_nZoom As Integer) As Boolean
-        ' Coordinates are rounded to 4 decimals before they become text, e.g. 12.345678 becomes
-        ' "12.3457".
-        Return RequestNewMapASync(CStr(Math.Round(i_dblLong, 4)), CStr(Math.Round(i_dblLat, 4)), CStr(i_nZoom))
+        ' Coordinates are rounded to 4 decimals before they become text with a decimal point
+        ' whatever the device's culture, e.g. 12.345678 becomes "12.3457".
+        Return RequestNewMapASync(Math.Round(i_dblLong, 4).ToString(Globalization.CultureInfo.InvariantCulture), _
+                                  Math.Round(i_dblLat, 4).ToString(Globalization.CultureInfo.InvariantCulture), CStr(i_nZoom))
     End Function
 
     Private moThreadPing As Thread                                      'device updating thread 
@@ -100,6 +101,7 @@ Public Class MapquestMap
         Dim sMapLoc As String = "\map.gif"
         Dim strWrk As String
         Dim strWrk2 As String
+        Dim oWResp As WebResponse = Nothing
 
         Try
             'get the file instream and reader.
@@ -113,7 +115,7 @@ Public Class MapquestMap
             End While
 
             mowr = WebRequest.Create(Me.pstrOpeningAddress)
-            Dim oWResp As WebResponse = mowr.GetResponse()
+            oWResp = mowr.GetResponse()
 
 
             ' An abort skips both MapLoaded and MapLoadError.
@@ -142,10 +144,11 @@ Public Class MapquestMap
 
 
             Dim imag As System.IO.BinaryWriter
+            ' Exactly ContentLength bytes are read before the file is made. If the length is -1,
+            ' ReadBytes throws, and the Catch handles it.
+            Dim laImage() As Byte = oBinRead.ReadBytes(CType(oWResp.ContentLength, Integer))
             imag = New System.IO.BinaryWriter(System.IO.File.Create(sMapLoc))
-            ' Exactly ContentLength bytes are read. If the length is -1, ReadBytes throws, and the
-            ' Catch handles it.
-            imag.Write(oBinRead.ReadBytes(CType(oWResp.ContentLength, Integer)))
+            imag.Write(laImage)
             imag.Flush()
             imag.Close()
             oBinRead.Close()
@@ -153,11 +156,12 @@ Public Class MapquestMap
 
             RaiseEvent MapLoaded(sMapLoc)
         Catch ex As Exception
-            ' This event carries the target file path, not the exception text.
-            RaiseEvent MapLoadError(sMapLoc)
+            RaiseEvent MapLoadError(ex.Message)
         End Try
 
 breakout:
+        ' The last reply is closed however the load ended, aborted or failed.
+        If oWResp IsNot Nothing Then oWResp.Close()
         mowr = Nothing
         moThread = Nothing
         ' Cleared last, after the request is released. This allows a new request and ends the ping

@@ -52,7 +52,7 @@ Public Class SimpleTCP
 
             ' Reading runs asynchronously from here on, so the data and error events fire on the
             ' callback thread, not the form's thread.
-            mobjClient.BeginReceive(marData, 0, 8192, SocketFlags.None, AddressOf DoRead, Nothing)
+            mobjClient.BeginReceive(marData, 0, 8192, SocketFlags.None, AddressOf DoRead, mobjClient)
 
             Return True
 
@@ -70,14 +70,17 @@ Public Class SimpleTCP
 
     Public Sub Disconnect()
         If Not mobjClient Is Nothing Then
+            ' Cleared before the close, so the receive that the close ends no longer sees its
+            ' socket as the current one.
+            Dim loClient As Socket = mobjClient
+            mobjClient = Nothing
             Try
-                mobjClient.Shutdown(SocketShutdown.Both)
-                mobjClient.Close()
+                loClient.Shutdown(SocketShutdown.Both)
+                loClient.Close()
             Catch exp As Exception
 
             End Try
 
-            mobjClient = Nothing
         End If
 
     End Sub
@@ -139,15 +142,16 @@ Public Class SimpleTCP
 
     Private Sub DoRead(ByVal ar As IAsyncResult)
 
-
+        ' The socket this receive was started on; a later Connect may have replaced mobjClient.
+        Dim loClient As Socket = ar.AsyncState
         Dim nBytesRec As Integer
         Try
 
 
-            nBytesRec = mobjClient.EndReceive(ar)
+            nBytesRec = loClient.EndReceive(ar)
             ' Zero bytes means the remote side closed the connection.
             If nBytesRec < 1 Then
-                Disconnect()
+                If loClient Is mobjClient Then Disconnect()
                 Exit Sub
             End If
 
@@ -161,10 +165,13 @@ Public Class SimpleTCP
 
             ' The next receive starts only after the data has been copied out, because it writes
             ' into the same shared buffer.
-            mobjClient.BeginReceive(marData, 0, 8192, SocketFlags.None, AddressOf DoRead, Nothing)
+            loClient.BeginReceive(marData, 0, 8192, SocketFlags.None, AddressOf DoRead, loClient)
 
 
         Catch exp As Exception
+            ' A receive on a socket that is no longer current, closed by Disconnect or replaced by
+            ' Connect, ends here and leaves the current one alone.
+            If loClient IsNot mobjClient Then Exit Sub
             ' The socket is dropped before the event is raised, so State already reads
             ' Disconnected inside the handler.
             disconnect()

@@ -36,9 +36,10 @@ Public Class YahooMap
                                        ByVal i_nWidth As Integer, _
                                        ByVal i_nHeight As Integer) As Boolean
 
-        ' Coordinates are rounded to 4 decimals, so 12.345678 is sent as "12.3457".
-        Return RequestNewMapASync(CStr(Math.Round(i_dblLong, 4)), _
-                                  CStr(Math.Round(i_dblLat, 4)), _
+        ' Coordinates are rounded to 4 decimals, so 12.345678 is sent as "12.3457", with a decimal
+        ' point whatever the device's culture.
+        Return RequestNewMapASync(Math.Round(i_dblLong, 4).ToString(Globalization.CultureInfo.InvariantCulture), _
+                                  Math.Round(i_dblLat, 4).ToString(Globalization.CultureInfo.InvariantCulture), _
                                   CStr(i_nZoom), _
                                   CStr(i_nWidth), _
                                   CStr(i_nHeight))
@@ -94,6 +95,7 @@ Public Class YahooMap
     'Execute the get map thread
     Private Sub ExecuteGetMap()
         Dim sLoc As String = "\map.gif"
+        Dim mowrsp As System.Net.WebResponse = Nothing
 
         Try
             sLoc = "\map_" & Format(Now(), "yyyyMMddhhmmss") & ".gif"
@@ -104,7 +106,7 @@ Public Class YahooMap
                 sLoc = "\map_" & Format(Now(), "yyyyMMddhhmmss") & "_" & nCount & ".gif"
             Loop
             mowr = System.Net.WebRequest.Create(pstrOpeningAddress)
-            Dim mowrsp As System.Net.WebResponse = mowr.GetResponse
+            mowrsp = mowr.GetResponse
             ' If Abort was set while waiting for the reply, leave without raising either map
             ' event.
             If mbolAbort = True Then Exit Try
@@ -124,13 +126,18 @@ Public Class YahooMap
             Dim brin As New IO.BinaryReader(mowrsp.GetResponseStream)
             Dim brout As New IO.BinaryWriter(IO.File.Create(sLoc))
             Try
-                ' The copy ends only when ReadByte throws at the end of the stream; that exception
-                ' is swallowed, so the file is then closed and reported as loaded.
+                ' The copy ends when ReadByte throws at the end of the stream, and the file is then
+                ' closed and reported as loaded.
                 While 1 = 1
                     brout.Write(brin.ReadByte)
                 End While
-            Catch ex As Exception
+            Catch ex As IO.EndOfStreamException
                 'do nothing
+            Catch ex As Exception
+                ' A connection lost partway leaves part of a picture: it is removed and the load fails.
+                brout.Close()
+                IO.File.Delete(sLoc)
+                Throw
             End Try
 
             brout.Flush()
@@ -142,9 +149,11 @@ Public Class YahooMap
 
         Catch ex As Exception
 
-            RaiseEvent MapLoadError(sLoc)
+            RaiseEvent MapLoadError(ex.Message)
 
         End Try
+        ' The last reply is closed however the load ended, aborted or failed.
+        If mowrsp IsNot Nothing Then mowrsp.Close()
 
         mowr = Nothing
         moThread = Nothing

@@ -17,6 +17,10 @@ Public Class MapServer
     ''' Milliseconds each answer waits before it is sent, to stand in for a slow network.
     ''' </summary>
     Public pnDelay As Integer = 0
+    ''' <summary>
+    ''' When set, each image is cut off halfway by a reset connection, as a network that fails.
+    ''' </summary>
+    Public pbolCutImage As Boolean = False
     Public pnRequests As Integer = 0
 
     Public Sub New(Optional ByVal i_nPort As Integer = 0)
@@ -71,18 +75,20 @@ Public Class MapServer
             Dim loQuery As Specialized.NameValueCollection = Web.HttpUtility.ParseQueryString(loUri.Query)
             Dim lsType As String
             Dim laBody() As Byte
+            Dim ldLong, ldLat As Double
             If loUri.AbsolutePath.EndsWith("/mapImage") Then
                 Dim lsImage As String = "http://" & loUri.Authority & "/MapsService/V1/image.gif?longitude=" & loQuery("longitude") _
                     & "&latitude=" & loQuery("latitude") & "&zoom=" & loQuery("zoom") _
                     & "&width=" & loQuery("image_width") & "&height=" & loQuery("image_height")
                 lsType = "text/xml"
                 laBody = Encoding.UTF8.GetBytes("<?xml version=""1.0""?><Result>" & System.Security.SecurityElement.Escape(lsImage) & "</Result>")
-            ElseIf loUri.AbsolutePath.EndsWith("/image.gif") Then
+            ElseIf loUri.AbsolutePath.EndsWith("/image.gif") _
+                AndAlso Double.TryParse(loQuery("longitude"), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, ldLong) _
+                AndAlso Double.TryParse(loQuery("latitude"), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, ldLat) Then
                 lsType = "image/gif"
-                laBody = DrawMap(Double.Parse(loQuery("longitude"), Globalization.CultureInfo.InvariantCulture), _
-                                 Double.Parse(loQuery("latitude"), Globalization.CultureInfo.InvariantCulture), _
-                                 CInt(loQuery("zoom")), CInt(loQuery("width")), CInt(loQuery("height")))
+                laBody = DrawMap(ldLong, ldLat, CInt(loQuery("zoom")), CInt(loQuery("width")), CInt(loQuery("height")))
             Else
+                ' Another address, or an image whose position is not two decimal numbers.
                 Dim laNotFound() As Byte = Encoding.ASCII.GetBytes("HTTP/1.0 404 Not Found" & vbCrLf & "Content-Length: 0" & vbCrLf & vbCrLf)
                 loStream.Write(laNotFound, 0, laNotFound.Length)
                 Return
@@ -90,6 +96,13 @@ Public Class MapServer
             Dim laHead() As Byte = Encoding.ASCII.GetBytes("HTTP/1.0 200 OK" & vbCrLf & "Content-Type: " & lsType & vbCrLf _
                 & "Content-Length: " & laBody.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf)
             loStream.Write(laHead, 0, laHead.Length)
+            If pbolCutImage AndAlso lsType = "image/gif" Then
+                loStream.Write(laBody, 0, laBody.Length \ 2)
+                Threading.Thread.Sleep(200)
+                loClient.Client.LingerState = New LingerOption(True, 0)
+                loClient.Client.Close()
+                Return
+            End If
             loStream.Write(laBody, 0, laBody.Length)
         End Using
     End Sub

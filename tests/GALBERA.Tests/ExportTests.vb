@@ -162,7 +162,7 @@ Public Class ExportTests
 
     <Fact>
     Public Sub KmlExportIsWellFormedWithPlacemarksAndSatelliteText()
-        Settings("ExportType = 3", "ExportPeriod = 0", "ExportKMLSatelliteInformation = True")
+        Settings("ExportType = 3", "ExportPeriod = 0", "ExportKMLSatelliteInformation = True", "ExportPeriodMarker = M&1<")
         Using loRcv As New Receiver(3), loApp As New AppHost()
             Assert.True(loApp.StartGps())
             loRcv.Fix(49.5, 84.25)
@@ -176,7 +176,7 @@ Public Class ExportTests
         Dim loPlacemarks As Xml.XmlNodeList = loKml.GetElementsByTagName("Placemark")
         Assert.Equal(2, loPlacemarks.Count)
         Assert.Equal("-84.2500,49.6000,120", loPlacemarks(1)("Point")("coordinates").InnerText.Trim())
-        Assert.Matches("^M1-\d{14}$", loPlacemarks(1)("name").InnerText)
+        Assert.Matches("^M&1<-\d{14}$", loPlacemarks(1)("name").InnerText)
         Assert.Contains("HDOP: 1.3", loPlacemarks(1)("description").InnerText)
     End Sub
 
@@ -220,6 +220,34 @@ Public Class ExportTests
                 loListener.Stop()
             End Try
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub TcpConnectAgainKeepsTheNewConnection()
+        Dim loListener As New TcpListener(IPAddress.Loopback, 0)
+        loListener.Start()
+        Dim lnPort As Integer = CType(loListener.LocalEndpoint, IPEndPoint).Port
+        Dim loTcp As New SimpleTCP()
+        Dim lsError As String = Nothing
+        AddHandler loTcp.ErrorRecieved, Sub(s) lsError = s
+        Try
+            Assert.True(loTcp.Connect("127.0.0.1", lnPort, ""))
+            Using loFirst As TcpClient = loListener.AcceptTcpClient()
+                ' The first connection's receive is still pending.
+                Assert.True(loTcp.Connect("127.0.0.1", lnPort, ""))
+                Using loSecond As TcpClient = loListener.AcceptTcpClient()
+                    Thread.Sleep(500)
+                    Assert.Null(lsError)
+                    Assert.Equal(SimpleTCP.eSimpleTCPState.SimpleTCPState_Connected, loTcp.State)
+                    loTcp.Send("A7")
+                    Dim laBuffer(15) As Byte
+                    Assert.Equal(2, loSecond.GetStream().Read(laBuffer, 0, laBuffer.Length))
+                End Using
+            End Using
+        Finally
+            loTcp.Disconnect()
+            loListener.Stop()
+        End Try
     End Sub
 
     <Fact>

@@ -17,6 +17,7 @@ Public Module MapService
             Environment.SetEnvironmentVariable("http_proxy", "http://127.0.0.1:" & moServer.Port)
         End If
         moServer.pnDelay = 0
+        moServer.pbolCutImage = False
         Return moServer
     End Function
 
@@ -111,7 +112,7 @@ Public Class MapTests
             loServer.Stop()
             Try
                 loApp.UI(Sub() loForm.mnuRefreshMap.PerformClick())
-                Assert.True(loApp.WaitLog("Error:\map_"))
+                Assert.True(loApp.WaitLog("Connection refused"))
                 ' A failed load ends as a loaded one does.
                 Assert.True(WaitFor(Function() LogCount(loApp, "Map Load Time") = 3))
                 Assert.False(loApp.UI(Function() loForm.atxMapStatus.Visible))
@@ -121,7 +122,18 @@ Public Class MapTests
             Dim loShown As Object = GetField(loForm, "moLargeMapBitmap")
             loApp.UI(Sub() loForm.mnuRefreshMap.PerformClick())
             Assert.True(WaitFor(Function() GetField(loForm, "moLargeMapBitmap") IsNot loShown))
-            Assert.Single(loApp.Log(), Function(l) l.StartsWith("Error:\map_"))
+            Assert.Single(loApp.Log(), Function(l) l.StartsWith("Error:"))
+
+            ' A picture cut off by the network is an error too: the map shown stays and no part
+            ' of the picture is left behind.
+            Assert.True(WaitFor(Function() GetField(loForm, "_moMapquest") Is Nothing))
+            loShown = GetField(loForm, "moLargeMapBitmap")
+            loServer.pbolCutImage = True
+            loApp.UI(Sub() loForm.mnuRefreshMap.PerformClick())
+            Assert.True(loApp.WaitLog("Connection reset"))
+            Assert.True(WaitFor(Function() LogCount(loApp, "Map Load Time") = 5))
+            Assert.Same(loShown, GetField(loForm, "moLargeMapBitmap"))
+            Assert.Equal(laMapFiles, Directory.GetFiles("/", "map_*.gif"))
         End Using
     End Sub
 
@@ -236,6 +248,25 @@ Public Class MapTests
             Assert.True(WaitFor(Function() loServer.pnRequests = lnRequests + 2))
             Assert.True(WaitFor(Function() GetField(loForm, "_moMapquest") Is Nothing))
         End Using
+
+        ' With a culture that writes decimal commas, the map service still gets decimal points,
+        ' from a fix and from Refresh Map.
+        Globalization.CultureInfo.DefaultThreadCurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Using loRcv As New Receiver(3), loApp As New AppHost()
+                Dim loForm As GALBERA_Main = loApp.Form
+                Assert.True(loApp.StartGps())
+                loRcv.Fix(49.7, 84.25)
+                Assert.True(WaitFor(Function() loApp.UI(Function() loForm.PictureBox1.Image IsNot Nothing)))
+                Assert.True(WaitFor(Function() GetField(loForm, "_moMapquest") Is Nothing))
+                Assert.Equal("49,7000", loApp.UI(Function() loForm.txtLatitude.Text))
+                Dim loShown As Object = GetField(loForm, "moLargeMapBitmap")
+                loApp.UI(Sub() loForm.mnuRefreshMap.PerformClick())
+                Assert.True(WaitFor(Function() GetField(loForm, "moLargeMapBitmap") IsNot loShown))
+            End Using
+        Finally
+            Globalization.CultureInfo.DefaultThreadCurrentCulture = Nothing
+        End Try
     End Sub
 
     <Fact>
