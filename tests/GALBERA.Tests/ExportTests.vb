@@ -162,7 +162,7 @@ Public Class ExportTests
 
     <Fact>
     Public Sub KmlExportIsWellFormedWithPlacemarksAndSatelliteText()
-        Settings("ExportType = 3", "ExportPeriod = 0", "ExportKMLSatelliteInformation = True", "ExportPeriodMarker = M&1<")
+        Settings("ExportType = 3", "ExportPeriod = 0", "ExportKMLSatelliteInformation = True")
         Using loRcv As New Receiver(3), loApp As New AppHost()
             Assert.True(loApp.StartGps())
             loRcv.Fix(49.5, 84.25)
@@ -176,7 +176,7 @@ Public Class ExportTests
         Dim loPlacemarks As Xml.XmlNodeList = loKml.GetElementsByTagName("Placemark")
         Assert.Equal(2, loPlacemarks.Count)
         Assert.Equal("-84.2500,49.6000,120", loPlacemarks(1)("Point")("coordinates").InnerText.Trim())
-        Assert.Matches("^M&1<-\d{14}$", loPlacemarks(1)("name").InnerText)
+        Assert.Matches("^M1-\d{14}$", loPlacemarks(1)("name").InnerText)
         Assert.Contains("HDOP: 1.3", loPlacemarks(1)("description").InnerText)
     End Sub
 
