@@ -1,4 +1,0 @@
-Partial Public Class GALBERA_Main
-    Inherits System.Windows.Forms.Form
-
-End Class
