@@ -13,17 +13,17 @@ Partial Public Class GALBERA_Main
     Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim obUpdateDebugHandler As System.EventHandler = New System.EventHandler(AddressOf AddDebug)
 
-        ' A non-Nothing moMapquest means a request is in progress. A new map is requested only
+        ' A non-Nothing moMap means a request is in progress. A new map is requested only
         ' while it is Nothing.
-        If moMapquest IsNot Nothing Then
+        If moMap IsNot Nothing Then
             'looks like the map object is already busy
             If moInvoker IsNot Nothing Then
                 moInvoker.Invoke(obUpdateDebugHandler, Me, New UpdateDebug("Map Already Loading"))
             End If
         Else
             'create new map
-            moMapquest = New YahooMap()
-            Dim lbMapRetrieved As Boolean = moMapquest.RequestNewMapASync("-84", "40", CStr(moOptions.pnMapZoomLevel), CStr(moOptions.pnMapWidth), CStr(moOptions.pnMapHeight))
+            moMap = New YahooMap()
+            Dim lbMapRetrieved As Boolean = moMap.RequestNewMapASync("-84", "40", CStr(moOptions.pnMapZoomLevel), CStr(moOptions.pnMapWidth), CStr(moOptions.pnMapHeight))
             If (lbMapRetrieved = False) Then
                 If moInvoker IsNot Nothing Then
                     moInvoker.Invoke(obUpdateDebugHandler, Me, New UpdateDebug("Error refreshing map"))

@@ -492,31 +492,31 @@ CleanUp:
         End Try
     End Sub
 
-    Private Sub moMapquest_MapLoaded(ByVal sMapLoc As String) Handles moMapquest.MapLoaded
+    Private Sub moMap_MapLoaded(ByVal sMapLoc As String) Handles moMap.MapLoaded
         If Me.moInvoker IsNot Nothing Then
             Me.moInvoker.Invoke(AddressOf Me.RefreshMap, Me, New UpdateMap(sMapLoc))
         End If
 
     End Sub
-    Private Sub moMapquest_MapLoadError(ByVal sError As String) Handles moMapquest.MapLoadError
+    Private Sub moMap_MapLoadError(ByVal sError As String) Handles moMap.MapLoadError
         If Me.moInvoker IsNot Nothing Then
             Me.moInvoker.Invoke(AddressOf Me.AddDebug, Me, New UpdateDebug("Error:" & sError))
         End If
     End Sub
 
-    Private Sub moMapquest_MapRetrieveStart() Handles moMapquest.MapRetrieveStart
+    Private Sub moMap_MapRetrieveStart() Handles moMap.MapRetrieveStart
         If Me.moInvoker IsNot Nothing Then
             Me.moInvoker.Invoke(AddressOf Me.EventMapRetrieveStart)
         End If
     End Sub
 
-    Private Sub moMapquest_MapRetrieveStop() Handles moMapquest.MapRetrieveStop
+    Private Sub moMap_MapRetrieveStop() Handles moMap.MapRetrieveStop
         If Me.moInvoker IsNot Nothing Then
             Me.moInvoker.Invoke(AddressOf Me.EventMapRetrieveStop)
         End If
     End Sub
 
-    Private Sub moMapquest_MapUpdatePing() Handles moMapquest.MapUpdatePing
+    Private Sub moMap_MapUpdatePing() Handles moMap.MapUpdatePing
         If Me.moInvoker IsNot Nothing Then
             Me.moInvoker.Invoke(AddressOf Me.EventMapUpdatePing)
         End If
@@ -540,7 +540,7 @@ CleanUp:
         atxMapStatus.Visible = False
         Me.moMapTiming = Nothing
 
-        Me.moMapquest = Nothing
+        Me.moMap = Nothing
     End Sub
 
     Private Sub EventMapUpdatePing(ByVal sender As Object, ByVal obj As EventArgs)
@@ -590,7 +590,7 @@ CleanUp:
     Private Sub ManualRefreshMap()
 
         ' Only one map request may run at a time.
-        If Me.moMapquest IsNot Nothing Then
+        If Me.moMap IsNot Nothing Then
             If Me.moInvoker IsNot Nothing Then
                 Me.moInvoker.Invoke(AddressOf Me.AddDebug, Me, New UpdateDebug("Map Already Loading"))
             End If
@@ -605,11 +605,11 @@ CleanUp:
             Exit Sub
         End If
 
-        moMapquest = New YahooMap
+        moMap = New YahooMap
         ' The text boxes show the position in the device's culture; it is read back as numbers so
         ' the map service gets decimal points.
         Dim olExists As Boolean = _
-            moMapquest.RequestNewMapASync(CDbl(Me.txtLongitude.Text), CDbl(Me.txtLatitude.Text), _
+            moMap.RequestNewMapASync(CDbl(Me.txtLongitude.Text), CDbl(Me.txtLatitude.Text), _
                 Me.moOptions.pnMapZoomLevel, Me.moOptions.pnMapWidth, Me.moOptions.pnMapHeight)
         If olExists = False AndAlso Me.moInvoker IsNot Nothing Then
             Me.moInvoker.Invoke(AddressOf Me.AddDebug, Me, New UpdateDebug("Error refreshing map"))

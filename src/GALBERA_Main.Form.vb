@@ -319,8 +319,8 @@ Partial Public Class GALBERA_Main
         ' GPS and the map download are stopped before the invoker is disposed, because the invoker
         ' carries the map updates from the other thread.
         GPSStop()
-        If moMapquest IsNot Nothing Then moMapquest.Abort()
-        moMapquest = Nothing
+        If moMap IsNot Nothing Then moMap.Abort()
+        moMap = Nothing
 
         If moKeyboard IsNot Nothing Then
             moKeyboard.UnRegister(System.Windows.Forms.Keys.Up)
@@ -474,7 +474,7 @@ Partial Public Class GALBERA_Main
 
     Private Sub mnuAbortLoad_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuAbortLoad.Click
 
-        If moMapquest IsNot Nothing Then moMapquest.Abort()
+        If moMap IsNot Nothing Then moMap.Abort()
 
     End Sub
 

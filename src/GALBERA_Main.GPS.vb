@@ -361,9 +361,9 @@ Partial Public Class GALBERA_Main
                         ' degrees on either axis and no request object is pending. The stored
                         ' position changes only if the request was accepted, so a refused request
                         ' is retried on the next fix.
-                        If (Math.Abs(pdCurrentMapLong - oPos.Pos.Longitude_Decimal) > 0.0001 Or Math.Abs(pdCurrentMapLat - oPos.Pos.Latitude_Decimal) > 0.0001) AndAlso moMapquest Is Nothing Then
-                            moMapquest = New YahooMap
-                            If moMapquest.RequestNewMapASync(oPos.Pos.Longitude_Decimal, oPos.Pos.Latitude_Decimal, moOptions.pnMapZoomLevel, moOptions.pnMapWidth, moOptions.pnMapHeight) Then
+                        If (Math.Abs(pdCurrentMapLong - oPos.Pos.Longitude_Decimal) > 0.0001 Or Math.Abs(pdCurrentMapLat - oPos.Pos.Latitude_Decimal) > 0.0001) AndAlso moMap Is Nothing Then
+                            moMap = New YahooMap
+                            If moMap.RequestNewMapASync(oPos.Pos.Longitude_Decimal, oPos.Pos.Latitude_Decimal, moOptions.pnMapZoomLevel, moOptions.pnMapWidth, moOptions.pnMapHeight) Then
                                 pdCurrentMapLong = oPos.Pos.Longitude_Decimal
                                 pdCurrentMapLat = oPos.Pos.Latitude_Decimal
                             End If

@@ -68,7 +68,7 @@ Partial Public Class GALBERA_Main
     ''' <summary>
     ''' This stays Nothing until a map is requested.
     ''' </summary>
-    Private WithEvents moMapquest As YahooMap = Nothing
+    Private WithEvents moMap As YahooMap = Nothing
 
     ''' <summary>
     ''' Map and export coordinates are held as Decimal, so they keep exact decimal digits and avoid

@@ -126,7 +126,7 @@ Public Class MapTests
 
             ' A picture cut off by the network is an error too: the map shown stays and no part
             ' of the picture is left behind.
-            Assert.True(WaitFor(Function() GetField(loForm, "_moMapquest") Is Nothing))
+            Assert.True(WaitFor(Function() GetField(loForm, "_moMap") Is Nothing))
             loShown = GetField(loForm, "moLargeMapBitmap")
             loServer.pbolCutImage = True
             loApp.UI(Sub() loForm.mnuRefreshMap.PerformClick())
@@ -161,7 +161,7 @@ Public Class MapTests
             loApp.UI(Sub() loForm.mnuRefreshMap.PerformClick())
             Assert.True(WaitFor(Function() loApp.UI(Function() loForm.atxMapStatus.Visible)))
             loApp.UI(Sub() loForm.mnuAbortLoad.PerformClick())
-            Assert.True(WaitFor(Function() GetField(loForm, "_moMapquest") Is Nothing))
+            Assert.True(WaitFor(Function() GetField(loForm, "_moMap") Is Nothing))
             Assert.False(loApp.UI(Function() loForm.atxMapStatus.Visible))
             Thread.Sleep(3500)
             Assert.Null(loApp.UI(Function() loForm.PictureBox1.Image))
@@ -237,7 +237,7 @@ Public Class MapTests
             Assert.True(loApp.StartGps())
             loRcv.Fix(49.5, 84.25)
             Assert.True(WaitFor(Function() loApp.UI(Function() loForm.PictureBox1.Image IsNot Nothing)))
-            Assert.True(WaitFor(Function() GetField(loForm, "_moMapquest") Is Nothing))
+            Assert.True(WaitFor(Function() GetField(loForm, "_moMap") Is Nothing))
             Dim lnRequests As Integer = loServer.pnRequests
             loRcv.Fix(49.5, 84.25)
             loRcv.Fix(49.50005, 84.25)
@@ -246,7 +246,7 @@ Public Class MapTests
             Assert.Equal(lnRequests, loServer.pnRequests)
             loRcv.Fix(49.6, 84.25)
             Assert.True(WaitFor(Function() loServer.pnRequests = lnRequests + 2))
-            Assert.True(WaitFor(Function() GetField(loForm, "_moMapquest") Is Nothing))
+            Assert.True(WaitFor(Function() GetField(loForm, "_moMap") Is Nothing))
         End Using
 
         ' With a culture that writes decimal commas, the map service still gets decimal points,
@@ -258,7 +258,7 @@ Public Class MapTests
                 Assert.True(loApp.StartGps())
                 loRcv.Fix(49.7, 84.25)
                 Assert.True(WaitFor(Function() loApp.UI(Function() loForm.PictureBox1.Image IsNot Nothing)))
-                Assert.True(WaitFor(Function() GetField(loForm, "_moMapquest") Is Nothing))
+                Assert.True(WaitFor(Function() GetField(loForm, "_moMap") Is Nothing))
                 Assert.Equal("49,7000", loApp.UI(Function() loForm.txtLatitude.Text))
                 Dim loShown As Object = GetField(loForm, "moLargeMapBitmap")
                 loApp.UI(Sub() loForm.mnuRefreshMap.PerformClick())
@@ -283,7 +283,7 @@ Public Class MapTests
             PressKey(loApp, "F5")
             Thread.Sleep(1000)
             Assert.Equal(lnRequests, loServer.pnRequests)
-            Assert.Null(GetField(loForm, "_moMapquest"))
+            Assert.Null(GetField(loForm, "_moMap"))
 
             loApp.UI(Sub() loForm.mnuMap.PerformClick())
             Assert.True(loApp.UI(Function() loForm.mnuMainMap.Enabled AndAlso loForm.pnMap.Visible))
