@@ -6,10 +6,10 @@ Partial Public Class GALBERA_Main
 
 #Region "Windows Form Designer generated code "
     Private Sub InitializeComponent()
-        Me.ListBox1 = New System.Windows.Forms.ListBox
-        Me.Button2 = New System.Windows.Forms.Button
+        Me.lstLog = New System.Windows.Forms.ListBox
+        Me.cmdDebugSerial = New System.Windows.Forms.Button
         Me.atxMapStatus = New System.Windows.Forms.ProgressBar
-        Me.PictureBox1 = New System.Windows.Forms.PictureBox
+        Me.picMap = New System.Windows.Forms.PictureBox
         Me.pnMap = New System.Windows.Forms.Panel
         Me.pnDebug = New System.Windows.Forms.Panel
         Me.MainMenu1 = New System.Windows.Forms.MainMenu
@@ -19,7 +19,7 @@ Partial Public Class GALBERA_Main
         Me.mnuOptions = New System.Windows.Forms.MenuItem
         Me.MenuItem3 = New System.Windows.Forms.MenuItem
         Me.mnuExit = New System.Windows.Forms.MenuItem
-        Me.MenuItem2 = New System.Windows.Forms.MenuItem
+        Me.mnuAntaris = New System.Windows.Forms.MenuItem
         Me.mnuAntarisQuerySBAS = New System.Windows.Forms.MenuItem
         Me.mnuView = New System.Windows.Forms.MenuItem
         Me.mnuDebug = New System.Windows.Forms.MenuItem
@@ -51,12 +51,12 @@ Partial Public Class GALBERA_Main
         Me.Label4 = New System.Windows.Forms.Label
         Me.lblSpeed = New System.Windows.Forms.Label
         Me.pnStartStop = New System.Windows.Forms.Panel
-        Me.NumericUpDown1 = New System.Windows.Forms.NumericUpDown
+        Me.nudComPort = New System.Windows.Forms.NumericUpDown
         Me.cmdGPSStartStop = New System.Windows.Forms.Button
         Me.lblSerialPort = New System.Windows.Forms.Label
         Me.cmdExportManual = New System.Windows.Forms.Button
         Me.cmdList = New System.Windows.Forms.Button
-        Me.Button1 = New System.Windows.Forms.Button
+        Me.cmdDebugMap = New System.Windows.Forms.Button
         Me.pnStrength3 = New System.Windows.Forms.Panel
         Me.pnStrength2 = New System.Windows.Forms.Panel
         Me.pnStrength1 = New System.Windows.Forms.Panel
@@ -93,7 +93,7 @@ Partial Public Class GALBERA_Main
         Me.pnSatalitePOS = New System.Windows.Forms.Panel
         Me.pnStats = New System.Windows.Forms.Panel
         Me.picSats = New System.Windows.Forms.PictureBox
-        Me.Timer1 = New System.Windows.Forms.Timer
+        Me.tmrLayout = New System.Windows.Forms.Timer
         Me.tmrExport = New System.Windows.Forms.Timer
         Me.pnSatelliteDOP = New System.Windows.Forms.Panel
         Me.txtVDOP = New System.Windows.Forms.TextBox
@@ -112,21 +112,21 @@ Partial Public Class GALBERA_Main
         Me.pnSatelliteDOP.SuspendLayout()
         Me.SuspendLayout()
         '
-        'ListBox1
+        'lstLog
         '
-        Me.ListBox1.Location = New System.Drawing.Point(32, 26)
-        Me.ListBox1.Name = "ListBox1"
-        Me.ListBox1.Size = New System.Drawing.Size(142, 82)
-        Me.ListBox1.TabIndex = 0
+        Me.lstLog.Location = New System.Drawing.Point(32, 26)
+        Me.lstLog.Name = "lstLog"
+        Me.lstLog.Size = New System.Drawing.Size(142, 82)
+        Me.lstLog.TabIndex = 0
         '
-        'Button2
+        'cmdDebugSerial
         '
-        Me.Button2.Location = New System.Drawing.Point(306, 320)
-        Me.Button2.Name = "Button2"
-        Me.Button2.Size = New System.Drawing.Size(62, 24)
-        Me.Button2.TabIndex = 7
-        Me.Button2.Text = "Debug"
-        Me.Button2.Visible = False
+        Me.cmdDebugSerial.Location = New System.Drawing.Point(306, 320)
+        Me.cmdDebugSerial.Name = "cmdDebugSerial"
+        Me.cmdDebugSerial.Size = New System.Drawing.Size(62, 24)
+        Me.cmdDebugSerial.TabIndex = 7
+        Me.cmdDebugSerial.Text = "Debug"
+        Me.cmdDebugSerial.Visible = False
         '
         'atxMapStatus
         '
@@ -136,15 +136,15 @@ Partial Public Class GALBERA_Main
         Me.atxMapStatus.Size = New System.Drawing.Size(186, 10)
         Me.atxMapStatus.Visible = False
         '
-        'PictureBox1
+        'picMap
         '
-        Me.PictureBox1.Location = New System.Drawing.Point(28, 24)
-        Me.PictureBox1.Name = "PictureBox1"
-        Me.PictureBox1.Size = New System.Drawing.Size(108, 76)
+        Me.picMap.Location = New System.Drawing.Point(28, 24)
+        Me.picMap.Name = "picMap"
+        Me.picMap.Size = New System.Drawing.Size(108, 76)
         '
         'pnMap
         '
-        Me.pnMap.Controls.Add(Me.PictureBox1)
+        Me.pnMap.Controls.Add(Me.picMap)
         Me.pnMap.Controls.Add(Me.atxMapStatus)
         Me.pnMap.Location = New System.Drawing.Point(8, 66)
         Me.pnMap.Name = "pnMap"
@@ -152,7 +152,7 @@ Partial Public Class GALBERA_Main
         '
         'pnDebug
         '
-        Me.pnDebug.Controls.Add(Me.ListBox1)
+        Me.pnDebug.Controls.Add(Me.lstLog)
         Me.pnDebug.Location = New System.Drawing.Point(260, 66)
         Me.pnDebug.Name = "pnDebug"
         Me.pnDebug.Size = New System.Drawing.Size(214, 124)
@@ -166,7 +166,7 @@ Partial Public Class GALBERA_Main
         '
         'mnuFile
         '
-        Me.mnuFile.MenuItems.Add(Me.MenuItem2)
+        Me.mnuFile.MenuItems.Add(Me.mnuAntaris)
         Me.mnuFile.MenuItems.Add(Me.mnuColdReset)
         Me.mnuFile.MenuItems.Add(Me.MenuItem4)
         Me.mnuFile.MenuItems.Add(Me.mnuOptions)
@@ -194,10 +194,10 @@ Partial Public Class GALBERA_Main
         '
         Me.mnuExit.Text = "E&xit"
         '
-        'MenuItem2
+        'mnuAntaris
         '
-        Me.MenuItem2.MenuItems.Add(Me.mnuAntarisQuerySBAS)
-        Me.MenuItem2.Text = "Antaris"
+        Me.mnuAntaris.MenuItems.Add(Me.mnuAntarisQuerySBAS)
+        Me.mnuAntaris.Text = "Antaris"
         '
         'mnuAntarisQuerySBAS
         '
@@ -391,7 +391,7 @@ Partial Public Class GALBERA_Main
         '
         'pnStartStop
         '
-        Me.pnStartStop.Controls.Add(Me.NumericUpDown1)
+        Me.pnStartStop.Controls.Add(Me.nudComPort)
         Me.pnStartStop.Controls.Add(Me.cmdGPSStartStop)
         Me.pnStartStop.Controls.Add(Me.lblSerialPort)
         Me.pnStartStop.Controls.Add(Me.cmdExportManual)
@@ -400,13 +400,13 @@ Partial Public Class GALBERA_Main
         Me.pnStartStop.Name = "pnStartStop"
         Me.pnStartStop.Size = New System.Drawing.Size(230, 30)
         '
-        'NumericUpDown1
+        'nudComPort
         '
-        Me.NumericUpDown1.Location = New System.Drawing.Point(45, 6)
-        Me.NumericUpDown1.Name = "NumericUpDown1"
-        Me.NumericUpDown1.Size = New System.Drawing.Size(58, 24)
-        Me.NumericUpDown1.TabIndex = 1
-        Me.NumericUpDown1.Value = New Decimal(New Integer() {1, 0, 0, 0})
+        Me.nudComPort.Location = New System.Drawing.Point(45, 6)
+        Me.nudComPort.Name = "nudComPort"
+        Me.nudComPort.Size = New System.Drawing.Size(58, 24)
+        Me.nudComPort.TabIndex = 1
+        Me.nudComPort.Value = New Decimal(New Integer() {1, 0, 0, 0})
         '
         'cmdGPSStartStop
         '
@@ -440,14 +440,14 @@ Partial Public Class GALBERA_Main
         Me.cmdList.TabIndex = 0
         Me.cmdList.Text = "List"
         '
-        'Button1
+        'cmdDebugMap
         '
-        Me.Button1.Location = New System.Drawing.Point(380, 362)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(46, 18)
-        Me.Button1.TabIndex = 6
-        Me.Button1.Text = "Button1"
-        Me.Button1.Visible = False
+        Me.cmdDebugMap.Location = New System.Drawing.Point(380, 362)
+        Me.cmdDebugMap.Name = "cmdDebugMap"
+        Me.cmdDebugMap.Size = New System.Drawing.Size(46, 18)
+        Me.cmdDebugMap.TabIndex = 6
+        Me.cmdDebugMap.Text = "Button1"
+        Me.cmdDebugMap.Visible = False
         '
         'pnStrength3
         '
@@ -736,9 +736,9 @@ Partial Public Class GALBERA_Main
         Me.picSats.Name = "picSats"
         Me.picSats.Size = New System.Drawing.Size(48, 32)
         '
-        'Timer1
+        'tmrLayout
         '
-        Me.Timer1.Interval = 250
+        Me.tmrLayout.Interval = 250
         '
         'tmrExport
         '
@@ -813,8 +813,8 @@ Partial Public Class GALBERA_Main
         Me.Controls.Add(Me.pnStartStop)
         Me.Controls.Add(Me.pnGPSControls)
         Me.Controls.Add(Me.pnDebug)
-        Me.Controls.Add(Me.Button1)
-        Me.Controls.Add(Me.Button2)
+        Me.Controls.Add(Me.cmdDebugMap)
+        Me.Controls.Add(Me.cmdDebugSerial)
         Me.MaximizeBox = False
         Me.Menu = Me.MainMenu1
         Me.Name = "GALBERA_Main"

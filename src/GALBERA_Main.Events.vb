@@ -10,7 +10,7 @@ Partial Public Class GALBERA_Main
 
 #Region "Events Interface"
 
-    Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.Click
+    Private Sub cmdDebugMap_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdDebugMap.Click
         Dim obUpdateDebugHandler As System.EventHandler = New System.EventHandler(AddressOf AddDebug)
 
         ' A non-Nothing moMap means a request is in progress. A new map is requested only
@@ -58,7 +58,7 @@ Partial Public Class GALBERA_Main
             lsSelected = lsSelected.Substring(3, lsSelected.Length - 4)
             ' A non-numeric remainder leaves the port selector unchanged.
             If IsNumeric(lsSelected) Then
-                NumericUpDown1.Value = CInt(lsSelected)
+                nudComPort.Value = CInt(lsSelected)
             End If
 
         End If
@@ -68,10 +68,10 @@ Partial Public Class GALBERA_Main
 
     End Sub
 
-    Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Timer1.Tick
+    Private Sub tmrLayout_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tmrLayout.Tick
 
         ' Disabled first so the layout below runs only once.
-        Timer1.Enabled = False
+        tmrLayout.Enabled = False
 
         ' The whole window is placed on the screen's working area before the controls are placed
         ' and the default view is applied.

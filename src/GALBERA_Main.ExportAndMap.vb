@@ -480,9 +480,9 @@ CleanUp:
         Try
             ' Newest messages go to the top, and the list is capped at 1000 entries by dropping
             ' the oldest.
-            Me.ListBox1.Items.Insert(0, i_sMessage)
-            If ListBox1.Items.Count > 1000 Then
-                ListBox1.Items.RemoveAt(ListBox1.Items.Count - 1)
+            Me.lstLog.Items.Insert(0, i_sMessage)
+            If lstLog.Items.Count > 1000 Then
+                lstLog.Items.RemoveAt(lstLog.Items.Count - 1)
             End If
             If moOptions.pbExportLog AndAlso moFileLog IsNot Nothing Then
                 moFileLog.WriteLine("<" & Format(Now, "yyyyMMddHHmmss") & ">" & i_sMessage)
@@ -567,8 +567,8 @@ CleanUp:
         ' The zoom step is a quarter of the size the map exceeds the picture box by. With a 640
         ' pixel map and a 240 pixel box the step is 100, so zoom index 4 shows a 240 pixel window
         ' at 1:1 and index 0 shows the whole 640 pixels scaled down.
-        Me.mdZoomDeltaX = (omapBMP.Width - Me.PictureBox1.Width) / 4
-        Me.mdZoomDeltaY = (omapBMP.Height - Me.PictureBox1.Height) / 4
+        Me.mdZoomDeltaX = (omapBMP.Width - Me.picMap.Width) / 4
+        Me.mdZoomDeltaY = (omapBMP.Height - Me.picMap.Height) / 4
         Me.ResetOffsets(omapBMP)
 
         ' The picture box shows moBmpZoom, so the map it replaces can be released.
@@ -628,15 +628,15 @@ CleanUp:
         ' The clamp keeps the source window inside the bitmap. For a 640 pixel map, a 240 pixel
         ' box and index 2, the offset is at most 640-200-240=200, and 200 plus the 440 pixel
         ' window ends exactly at 640.
-        If Me.mnOffsetX > (moLargeMapBitmap.Width - (mdZoomDeltaX * (4 - mnZoomIndex)) - PictureBox1.Width) Then _
-            Me.mnOffsetX = (moLargeMapBitmap.Width - (mdZoomDeltaX * (4 - mnZoomIndex)) - PictureBox1.Width)
+        If Me.mnOffsetX > (moLargeMapBitmap.Width - (mdZoomDeltaX * (4 - mnZoomIndex)) - picMap.Width) Then _
+            Me.mnOffsetX = (moLargeMapBitmap.Width - (mdZoomDeltaX * (4 - mnZoomIndex)) - picMap.Width)
         If Me.mnOffsetY < 0 Then Me.mnOffsetY = 0
-        If Me.mnOffsetY > (moLargeMapBitmap.Height - (mdZoomDeltaY * (4 - mnZoomIndex)) - PictureBox1.Height) Then _
-            Me.mnOffsetY = (moLargeMapBitmap.Height - (mdZoomDeltaY * (4 - mnZoomIndex)) - PictureBox1.Height)
+        If Me.mnOffsetY > (moLargeMapBitmap.Height - (mdZoomDeltaY * (4 - mnZoomIndex)) - picMap.Height) Then _
+            Me.mnOffsetY = (moLargeMapBitmap.Height - (mdZoomDeltaY * (4 - mnZoomIndex)) - picMap.Height)
 
         ' The drawing buffer is made once at the picture box size and reused for every redraw.
         If moBmpZoom Is Nothing Then
-            moBmpZoom = New Bitmap(PictureBox1.Width, PictureBox1.Height)
+            moBmpZoom = New Bitmap(picMap.Width, picMap.Height)
         End If
         Dim g As Graphics = Graphics.FromImage(moBmpZoom)
         Dim rectSource As New Rectangle(Me.mnOffsetX, Me.mnOffsetY, moLargeMapBitmap.Width - (mdZoomDeltaX * Me.mnZoomIndex), moLargeMapBitmap.Height - (mdZoomDeltaY * Me.mnZoomIndex))
@@ -644,8 +644,8 @@ CleanUp:
         g.DrawImage(moLargeMapBitmap, rectDest, rectSource, GraphicsUnit.Pixel)
         g.Dispose()
 
-        Me.PictureBox1.Image = moBmpZoom
-        PictureBox1.Update()
+        Me.picMap.Image = moBmpZoom
+        picMap.Update()
 
     End Sub
 
@@ -654,8 +654,8 @@ CleanUp:
         If i_oLargeBitmap Is Nothing Then Return
         ' This centres the window using the same limit DrawMapImage clamps to; the maximum offset
         ' halved.
-        Me.mnOffsetX = (i_oLargeBitmap.Width - (Me.mdZoomDeltaX * (4 - Me.mnZoomIndex)) - Me.PictureBox1.Width) / 2
-        Me.mnOffsetY = (i_oLargeBitmap.Height - (Me.mdZoomDeltaY * (4 - Me.mnZoomIndex)) - Me.PictureBox1.Height) / 2
+        Me.mnOffsetX = (i_oLargeBitmap.Width - (Me.mdZoomDeltaX * (4 - Me.mnZoomIndex)) - Me.picMap.Width) / 2
+        Me.mnOffsetY = (i_oLargeBitmap.Height - (Me.mdZoomDeltaY * (4 - Me.mnZoomIndex)) - Me.picMap.Height) / 2
     End Sub
 
     Private Sub ResetOffsets()

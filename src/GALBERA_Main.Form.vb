@@ -270,7 +270,7 @@ Partial Public Class GALBERA_Main
 
     '************************************************************************************************************
     '************************************************************************************************************
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub GALBERA_Main_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         ' If the common file cannot be copied, the form closes before anything else is created.
         ' That is why Closing checks each object for Nothing before using it.
@@ -284,11 +284,11 @@ Partial Public Class GALBERA_Main
         ' The default map size is the screen's working area, which the map picture, laid out later
         ' by PlaceFormObjects, never exceeds.
         moOptions = New GALBERA_Options(Screen.PrimaryScreen.WorkingArea.Width, Screen.PrimaryScreen.WorkingArea.Height)
-        NumericUpDown1.Value = CDec(moOptions.pnComPort)
+        nudComPort.Value = CDec(moOptions.pnComPort)
 
         UpdateSpeedLabel()
 
-        ' Every key registered here must also be unregistered in Form1_Closing. Keep the two lists
+        ' Every key registered here must also be unregistered in GALBERA_Main_Closing. Keep the two lists
         ' the same.
         moKeyboard = New Utility.HotKeys()
         moKeyboard.Register(System.Windows.Forms.Keys.Up)
@@ -309,12 +309,12 @@ Partial Public Class GALBERA_Main
         moPower = New PsionTeklogix.Power.PowerManagement()
 
         'Start 1/2 second timer
-        Timer1.Enabled = True
+        tmrLayout.Enabled = True
 
     End Sub
     '************************************************************************************************************
     '************************************************************************************************************
-    Private Sub Form1_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
+    Private Sub GALBERA_Main_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
 
         ' GPS and the map download are stopped before the invoker is disposed, because the invoker
         ' carries the map updates from the other thread.
@@ -342,7 +342,7 @@ Partial Public Class GALBERA_Main
         If moOptions IsNot Nothing Then
             ' The COM port is read back from the spinner at close, so a change made on the form is
             ' saved even without opening Options.
-            moOptions.pnComPort = CInt(NumericUpDown1.Value)
+            moOptions.pnComPort = CInt(nudComPort.Value)
             moOptions.Save()
         End If
 
@@ -369,7 +369,7 @@ Partial Public Class GALBERA_Main
 
     End Sub
 
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
+    Private Sub cmdDebugSerial_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDebugSerial.Click
 
         'Debug Test Form for seriel port. 
         Dim loSerial As OpenNETCF.IO.Serial.Port
@@ -379,7 +379,7 @@ Partial Public Class GALBERA_Main
         Dim lstBytes As String
         Dim lnRet As Integer
 
-        loSerial = New OpenNETCF.IO.Serial.Port("COM" & NumericUpDown1.Value & ":")
+        loSerial = New OpenNETCF.IO.Serial.Port("COM" & nudComPort.Value & ":")
         loSerial.Settings.BaudRate = CType(moOptions.pnBuadRate, OpenNETCF.IO.Serial.BaudRates)
         loSerial.Settings.ByteSize = CByte(moOptions.pnByteSize)
         loSerial.Settings.Parity = OpenNETCF.IO.Serial.Parity.None
@@ -414,7 +414,7 @@ Partial Public Class GALBERA_Main
 #End Region 'Form Levet Stuff
 
 #Region "Map Mouse Commands"
-    Private Sub PictureBox1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseDown
+    Private Sub picMap_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picMap.MouseDown
 
         mbolIsDragging = True
         moDraggingStart.X = e.X
@@ -425,7 +425,7 @@ Partial Public Class GALBERA_Main
         mnOffsetYOrig = mnOffsetY
 
     End Sub
-    Private Sub PictureBox1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseMove
+    Private Sub picMap_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picMap.MouseMove
 
         If mbolIsDragging = True Then
             ' Dragging moves the view against the finger. With an origin offset of 100, a drag
@@ -436,7 +436,7 @@ Partial Public Class GALBERA_Main
         End If
 
     End Sub
-    Private Sub PictureBox1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseUp
+    Private Sub picMap_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picMap.MouseUp
 
         mbolIsDragging = False
         moDraggingStart.X = 0
@@ -493,11 +493,11 @@ Partial Public Class GALBERA_Main
 
 #End Region 'Map Mouse Commands
 
-    Private Sub ListBox1_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ListBox1.KeyUp
+    Private Sub lstLog_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles lstLog.KeyUp
 
         If e.KeyData = Keys.Enter Then
-            If ListBox1.SelectedIndex >= 0 Then
-                MsgBox(ListBox1.SelectedItem)
+            If lstLog.SelectedIndex >= 0 Then
+                MsgBox(lstLog.SelectedItem)
             End If
         End If
 
@@ -614,12 +614,12 @@ Partial Public Class GALBERA_Main
         End If
 
         'Take up the entire debug form
-        ListBox1.Left = 5
-        ListBox1.Top = 0
+        lstLog.Left = 5
+        lstLog.Top = 0
         ' The list fills its parent with a 5 pixel margin at the left and right and none at the
         ' top and bottom.
-        ListBox1.Height = ListBox1.Parent.Height - (2 * ListBox1.Top)
-        ListBox1.Width = ListBox1.Parent.Width - (2 * ListBox1.Left)
+        lstLog.Height = lstLog.Parent.Height - (2 * lstLog.Top)
+        lstLog.Width = lstLog.Parent.Width - (2 * lstLog.Left)
 
 
         'Map form is same as debug form.
@@ -664,10 +664,10 @@ Partial Public Class GALBERA_Main
         picSats.Height = pnStats.Height
 
 
-        PictureBox1.Top = 0
-        PictureBox1.Left = 0
-        PictureBox1.Width = PictureBox1.Parent.Width
-        PictureBox1.Height = PictureBox1.Parent.Height
+        picMap.Top = 0
+        picMap.Left = 0
+        picMap.Width = picMap.Parent.Width
+        picMap.Height = picMap.Parent.Height
 
         atxMapStatus.Left = 0
         ' The map status box is pinned along the bottom edge of the map panel, over the picture.

@@ -123,12 +123,12 @@ Partial Public Class GALBERA_Main
         ExportStartLog()
 
         'Set GPS Properties
-        If NumericUpDown1.Value > 9 Then
+        If nudComPort.Value > 9 Then
             ' The short form takes one digit, so port numbers from 10 use the device path form:
             ' 12 gives "\$device\COM12" and 3 gives "COM3:".
-            oPort = "\$device\COM" & NumericUpDown1.Value
+            oPort = "\$device\COM" & nudComPort.Value
         Else
-            oPort = "COM" & NumericUpDown1.Value & ":"
+            oPort = "COM" & nudComPort.Value & ":"
         End If
 
         moGPS.ComPort = oPort

@@ -46,7 +46,7 @@ Partial Public Class GALBERA_Main
     Private msCurrentMarker As String = ""
     Private mbHasChangedMarker As Boolean = False
 
-    Friend WithEvents ListBox1 As System.Windows.Forms.ListBox
+    Friend WithEvents lstLog As System.Windows.Forms.ListBox
 
 
     ''' <summary>
@@ -139,7 +139,7 @@ Partial Public Class GALBERA_Main
 
 
     Friend WithEvents cmdExportManual As System.Windows.Forms.Button
-    Friend WithEvents Timer1 As System.Windows.Forms.Timer
+    Friend WithEvents tmrLayout As System.Windows.Forms.Timer
     Friend WithEvents tmrExport As System.Windows.Forms.Timer
     Friend WithEvents pnSatelliteDOP As System.Windows.Forms.Panel
 
@@ -150,13 +150,13 @@ Partial Public Class GALBERA_Main
     Friend WithEvents Label6 As System.Windows.Forms.Label
     Friend WithEvents Label7 As System.Windows.Forms.Label
     Friend WithEvents mnuSataliteDOP As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem2 As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuAntaris As System.Windows.Forms.MenuItem
     Friend WithEvents mnuAntarisQuerySBAS As System.Windows.Forms.MenuItem
 
 
     Private moExportThread As Threading.Thread
-    Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
-    Friend WithEvents Button2 As System.Windows.Forms.Button
+    Friend WithEvents picMap As System.Windows.Forms.PictureBox
+    Friend WithEvents cmdDebugSerial As System.Windows.Forms.Button
 
     Friend WithEvents atxMapStatus As System.Windows.Forms.ProgressBar
     Friend WithEvents pnMap As System.Windows.Forms.Panel
@@ -189,7 +189,7 @@ Partial Public Class GALBERA_Main
     Friend WithEvents Label4 As System.Windows.Forms.Label
     Friend WithEvents pnStartStop As System.Windows.Forms.Panel
     Friend WithEvents lblSerialPort As System.Windows.Forms.Label
-    Friend WithEvents NumericUpDown1 As System.Windows.Forms.NumericUpDown
+    Friend WithEvents nudComPort As System.Windows.Forms.NumericUpDown
     Friend WithEvents cmdGPSStartStop As System.Windows.Forms.Button
     Friend WithEvents mnuRefreshMap As System.Windows.Forms.MenuItem
     Friend WithEvents mnuMainMap As System.Windows.Forms.MenuItem
@@ -238,7 +238,7 @@ Partial Public Class GALBERA_Main
     Friend WithEvents MenuItem4 As System.Windows.Forms.MenuItem
     Friend WithEvents cmdSatMinus As System.Windows.Forms.Button
     Friend WithEvents cmdSatAdd As System.Windows.Forms.Button
-    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents cmdDebugMap As System.Windows.Forms.Button
     Friend WithEvents cmdList As System.Windows.Forms.Button
     Friend WithEvents picSats As System.Windows.Forms.PictureBox
     Friend WithEvents mnuSatalitePOS As System.Windows.Forms.MenuItem

@@ -26,7 +26,7 @@ Partial Public Class fSerialList
         End Get
     End Property
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+    Private Sub cmdSelect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSelect.Click
         ' The dialog closes with OK only when a row is selected, so an OK result always comes with
         ' a listed port.
         If lstPorts.SelectedIndex < 0 Then
@@ -37,12 +37,12 @@ Partial Public Class fSerialList
         End If
     End Sub
 
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
+    Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
         Me.DialogResult = DialogResult.Cancel
         Me.Close()
     End Sub
 
-    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
+    Private Sub cmdRefresh_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdRefresh.Click
         ' The list is cleared before it is filled again, so a refresh starts from an empty list.
         lstPorts.Items.Clear()
         SerialDetector.ListPortsOpenNetCF(lstPorts.Items)

@@ -64,10 +64,10 @@ Public Class GpsTests
             Dim laLog() As String = loApp.Log()
             Assert.True(Array.FindIndex(laLog, Function(l) l.StartsWith("$GPVTG")) < Array.FindIndex(laLog, Function(l) l.StartsWith("$GPRMC")))
 
-            loApp.UI(Sub() loApp.Form.ListBox1.SelectedIndex = 0)
-            Dim lsLine As String = loApp.UI(Function() CStr(loApp.Form.ListBox1.SelectedItem))
+            loApp.UI(Sub() loApp.Form.lstLog.SelectedIndex = 0)
+            Dim lsLine As String = loApp.UI(Function() CStr(loApp.Form.lstLog.SelectedItem))
             loApp.Post(Sub() GetType(Control).GetMethod("OnKeyUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
-                            .Invoke(loApp.Form.ListBox1, {New KeyEventArgs(Keys.Enter)}))
+                            .Invoke(loApp.Form.lstLog, {New KeyEventArgs(Keys.Enter)}))
             Assert.Equal(lsLine, loApp.MessageBoxText())
         End Using
 

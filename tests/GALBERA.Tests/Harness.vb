@@ -73,9 +73,9 @@ Public Class AppHost
         moThread.SetApartmentState(ApartmentState.STA)
         moThread.Start()
         Assert.True(WaitFor(Function() Form IsNot Nothing AndAlso Form.IsHandleCreated))
-        ' Form1_Load sets the title and starts Timer1, which lays out the form and sets the default
+        ' GALBERA_Main_Load sets the title and starts tmrLayout, which lays out the form and sets the default
         ' view once, then turns itself off.
-        Assert.True(WaitFor(Function() UI(Function() Form.Text <> "" AndAlso Not Form.Timer1.Enabled)))
+        Assert.True(WaitFor(Function() UI(Function() Form.Text <> "" AndAlso Not Form.tmrLayout.Enabled)))
     End Sub
 
     Public Function UI(Of T)(ByVal i_fFunction As Func(Of T)) As T
@@ -127,7 +127,7 @@ Public Class AppHost
     End Function
 
     Public Function Log() As String()
-        Return UI(Function() Form.ListBox1.Items.Cast(Of Object)().Select(Function(o) CStr(o)).ToArray())
+        Return UI(Function() Form.lstLog.Items.Cast(Of Object)().Select(Function(o) CStr(o)).ToArray())
     End Function
 
     Public Function WaitLog(ByVal i_sText As String, Optional ByVal i_nSeconds As Integer = 10) As Boolean

@@ -48,7 +48,7 @@ Public Class MapTests
     End Function
 
     Private Shared Function Shown(ByVal i_oApp As AppHost) As Byte()
-        Return PngBytes(i_oApp, Function() i_oApp.Form.PictureBox1.Image)
+        Return PngBytes(i_oApp, Function() i_oApp.Form.picMap.Image)
     End Function
 
     Private Shared Function LogCount(ByVal i_oApp As AppHost, ByVal i_sText As String) As Integer
@@ -90,12 +90,12 @@ Public Class MapTests
             loApp.UI(Sub() loForm.mnuRefreshMap.PerformClick())
             Assert.True(loApp.WaitLog("Map Already Loading"))
             Assert.True(loApp.WaitLog("Map Load Time: "))
-            Assert.True(WaitFor(Function() loApp.UI(Function() loForm.PictureBox1.Image IsNot Nothing)))
+            Assert.True(WaitFor(Function() loApp.UI(Function() loForm.picMap.Image IsNot Nothing)))
             Assert.False(loApp.UI(Function() loForm.atxMapStatus.Visible))
             Assert.Equal(laMapFiles, Directory.GetFiles("/", "map_*.gif"))
             ' With the default map size the map covers the picture, its centre mark in the middle.
             Assert.True(loApp.UI(Function()
-                                     Dim loPicture As Bitmap = CType(loForm.PictureBox1.Image, Bitmap)
+                                     Dim loPicture As Bitmap = CType(loForm.picMap.Image, Bitmap)
                                      Dim loCentre As Color = loPicture.GetPixel(loPicture.Width \ 2, loPicture.Height \ 2)
                                      Return loPicture.GetPixel(0, 0).A = 255 AndAlso loPicture.GetPixel(loPicture.Width - 1, loPicture.Height - 1).A = 255 _
                                          AndAlso loCentre.R > 200 AndAlso loCentre.G < 50
@@ -145,7 +145,7 @@ Public Class MapTests
         i_oRcv.Fix(49.5, 84.25)
         Assert.True(i_oApp.WaitText(i_oApp.Form.txtLatitude, "49.5000"))
         i_oApp.UI(Sub() i_oApp.Form.mnuRefreshMap.PerformClick())
-        Assert.True(WaitFor(Function() i_oApp.UI(Function() i_oApp.Form.PictureBox1.Image IsNot Nothing)))
+        Assert.True(WaitFor(Function() i_oApp.UI(Function() i_oApp.Form.picMap.Image IsNot Nothing)))
     End Sub
 
     <Fact>
@@ -164,11 +164,11 @@ Public Class MapTests
             Assert.True(WaitFor(Function() GetField(loForm, "_moMap") Is Nothing))
             Assert.False(loApp.UI(Function() loForm.atxMapStatus.Visible))
             Thread.Sleep(3500)
-            Assert.Null(loApp.UI(Function() loForm.PictureBox1.Image))
+            Assert.Null(loApp.UI(Function() loForm.picMap.Image))
 
             loServer.pnDelay = 0
             loApp.UI(Sub() loForm.mnuRefreshMap.PerformClick())
-            Assert.True(WaitFor(Function() loApp.UI(Function() loForm.PictureBox1.Image IsNot Nothing)))
+            Assert.True(WaitFor(Function() loApp.UI(Function() loForm.picMap.Image IsNot Nothing)))
         End Using
     End Sub
 
@@ -203,7 +203,7 @@ Public Class MapTests
             PressKey(loApp, "Up")
             Assert.True(WaitFor(Function() CInt(GetField(loForm, "mnOffsetX")) = lnX + 5 AndAlso CInt(GetField(loForm, "mnOffsetY")) = lnY - 5))
 
-            Dim lnPicture As Long = loApp.UI(Function() loForm.PictureBox1.Handle.ToInt64())
+            Dim lnPicture As Long = loApp.UI(Function() loForm.picMap.Handle.ToInt64())
             Drag(lnPicture, 100, 100, 80, 90)
             Assert.True(WaitFor(Function() CInt(GetField(loForm, "mnOffsetX")) = lnX + 25 AndAlso CInt(GetField(loForm, "mnOffsetY")) = lnY + 5))
             For lnDrag As Integer = 1 To 3
@@ -222,7 +222,7 @@ Public Class MapTests
             loApp.UI(Sub() loForm.mnuZoomOut.PerformClick())
             PressKey(loApp, "F3")
             Assert.True(WaitFor(Function() CInt(GetField(loForm, "mnZoomIndex")) = 2))
-            Assert.Null(loApp.UI(Function() loForm.PictureBox1.Image))
+            Assert.Null(loApp.UI(Function() loForm.picMap.Image))
             LoadMap(loApp, loRcv)
             Assert.Equal(2, CInt(GetField(loForm, "mnZoomIndex")))
         End Using
@@ -236,7 +236,7 @@ Public Class MapTests
             Dim loForm As GALBERA_Main = loApp.Form
             Assert.True(loApp.StartGps())
             loRcv.Fix(49.5, 84.25)
-            Assert.True(WaitFor(Function() loApp.UI(Function() loForm.PictureBox1.Image IsNot Nothing)))
+            Assert.True(WaitFor(Function() loApp.UI(Function() loForm.picMap.Image IsNot Nothing)))
             Assert.True(WaitFor(Function() GetField(loForm, "_moMap") Is Nothing))
             Dim lnRequests As Integer = loServer.pnRequests
             loRcv.Fix(49.5, 84.25)
@@ -257,7 +257,7 @@ Public Class MapTests
                 Dim loForm As GALBERA_Main = loApp.Form
                 Assert.True(loApp.StartGps())
                 loRcv.Fix(49.7, 84.25)
-                Assert.True(WaitFor(Function() loApp.UI(Function() loForm.PictureBox1.Image IsNot Nothing)))
+                Assert.True(WaitFor(Function() loApp.UI(Function() loForm.picMap.Image IsNot Nothing)))
                 Assert.True(WaitFor(Function() GetField(loForm, "_moMap") Is Nothing))
                 Assert.Equal("49,7000", loApp.UI(Function() loForm.txtLatitude.Text))
                 Dim loShown As Object = GetField(loForm, "moLargeMapBitmap")
@@ -288,7 +288,7 @@ Public Class MapTests
             loApp.UI(Sub() loForm.mnuMap.PerformClick())
             Assert.True(loApp.UI(Function() loForm.mnuMainMap.Enabled AndAlso loForm.pnMap.Visible))
             PressKey(loApp, "F5")
-            Assert.True(WaitFor(Function() loApp.UI(Function() loForm.PictureBox1.Image IsNot Nothing)))
+            Assert.True(WaitFor(Function() loApp.UI(Function() loForm.picMap.Image IsNot Nothing)))
         End Using
     End Sub
 

@@ -37,25 +37,25 @@ Public Class PortListTests
                 Dim loList As fSerialList = loApp.Dialog(Of fSerialList)()
                 Assert.Equal({"COM4 - Test Serial A", "COM6 - IR Device"}, loApp.UI(Function() loList.lstPorts.Items.Cast(Of Object)().Select(Function(o) o.ToString()).ToArray()))
 
-                loApp.Post(Sub() loList.Button1.PerformClick())
+                loApp.Post(Sub() loList.cmdSelect.PerformClick())
                 Assert.Equal("Please select a valid port.", loApp.MessageBoxText())
                 Assert.True(loApp.UI(Function() loList.Visible))
 
                 RegisterPort("GalTest4", "COM8:", "Drivers\GalTest\Serial8", "Test Serial B")
-                loApp.UI(Sub() loList.Button3.PerformClick())
+                loApp.UI(Sub() loList.cmdRefresh.PerformClick())
                 Assert.Equal(3, loApp.UI(Function() loList.lstPorts.Items.Count))
 
                 loApp.UI(Sub() loList.lstPorts.SelectedIndex = 1)
-                loApp.UI(Sub() loList.Button1.PerformClick())
-                Assert.True(WaitFor(Function() loApp.UI(Function() loApp.Form.NumericUpDown1.Value) = 6))
+                loApp.UI(Sub() loList.cmdSelect.PerformClick())
+                Assert.True(WaitFor(Function() loApp.UI(Function() loApp.Form.nudComPort.Value) = 6))
                 loApp.WaitClosed()
 
                 loApp.Post(Sub() loApp.Form.cmdList.PerformClick())
                 loList = loApp.Dialog(Of fSerialList)()
                 loApp.UI(Sub() loList.lstPorts.SelectedIndex = 2)
-                loApp.UI(Sub() loList.Button2.PerformClick())
+                loApp.UI(Sub() loList.cmdCancel.PerformClick())
                 loApp.WaitClosed()
-                Assert.Equal(6, loApp.UI(Function() loApp.Form.NumericUpDown1.Value))
+                Assert.Equal(6, loApp.UI(Function() loApp.Form.nudComPort.Value))
             End Using
         Finally
             RemovePorts()

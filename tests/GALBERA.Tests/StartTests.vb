@@ -37,7 +37,7 @@ Public Class StartTests
             loApp.UI(Sub() loOptions.cmdOK.PerformClick())
             Assert.True(loApp.WaitText(loApp.Form.lblSpeed, "Speed(knots):"))
 
-            loApp.UI(Sub() loApp.Form.NumericUpDown1.Value = 7)
+            loApp.UI(Sub() loApp.Form.nudComPort.Value = 7)
         End Using
         Dim laLines() As String = File.ReadAllLines(SettingsFile)
         Assert.Contains("SpeedUnits = 2", laLines)
