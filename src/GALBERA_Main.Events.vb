@@ -34,13 +34,13 @@ Partial Public Class GALBERA_Main
     End Sub
 
     Private Sub UpdateSpeedLabel()
-        ' Values other than 0, 1 and 2 leave the label text unchanged.
+        ' Any other value leaves the label text unchanged.
         Select Case moOptions.pnSpeedUnits
-            Case 0
+            Case eSpeedUnits.eSpeedUnits_MPH
                 lblSpeed.Text = "Speed(mph):"
-            Case 1
+            Case eSpeedUnits.eSpeedUnits_KPH
                 lblSpeed.Text = "Speed(kph):"
-            Case 2
+            Case eSpeedUnits.eSpeedUnits_Knots
                 lblSpeed.Text = "Speed(knots):"
         End Select
     End Sub

@@ -567,8 +567,8 @@ CleanUp:
         ' The zoom step is a quarter of the size the map exceeds the picture box by. With a 640
         ' pixel map and a 240 pixel box the step is 100, so zoom index 4 shows a 240 pixel window
         ' at 1:1 and index 0 shows the whole 640 pixels scaled down.
-        Me.mdZoomDeltaX = (omapBMP.Width - Me.picMap.Width) / 4
-        Me.mdZoomDeltaY = (omapBMP.Height - Me.picMap.Height) / 4
+        Me.mdZoomDeltaX = (omapBMP.Width - Me.picMap.Width) / kMaxZoomIndex
+        Me.mdZoomDeltaY = (omapBMP.Height - Me.picMap.Height) / kMaxZoomIndex
         Me.ResetOffsets(omapBMP)
 
         ' The picture box shows moBmpZoom, so the map it replaces can be released.
@@ -628,11 +628,11 @@ CleanUp:
         ' The clamp keeps the source window inside the bitmap. For a 640 pixel map, a 240 pixel
         ' box and index 2, the offset is at most 640-200-240=200, and 200 plus the 440 pixel
         ' window ends exactly at 640.
-        If Me.mnOffsetX > (moLargeMapBitmap.Width - (mdZoomDeltaX * (4 - mnZoomIndex)) - picMap.Width) Then _
-            Me.mnOffsetX = (moLargeMapBitmap.Width - (mdZoomDeltaX * (4 - mnZoomIndex)) - picMap.Width)
+        If Me.mnOffsetX > (moLargeMapBitmap.Width - (mdZoomDeltaX * (kMaxZoomIndex - mnZoomIndex)) - picMap.Width) Then _
+            Me.mnOffsetX = (moLargeMapBitmap.Width - (mdZoomDeltaX * (kMaxZoomIndex - mnZoomIndex)) - picMap.Width)
         If Me.mnOffsetY < 0 Then Me.mnOffsetY = 0
-        If Me.mnOffsetY > (moLargeMapBitmap.Height - (mdZoomDeltaY * (4 - mnZoomIndex)) - picMap.Height) Then _
-            Me.mnOffsetY = (moLargeMapBitmap.Height - (mdZoomDeltaY * (4 - mnZoomIndex)) - picMap.Height)
+        If Me.mnOffsetY > (moLargeMapBitmap.Height - (mdZoomDeltaY * (kMaxZoomIndex - mnZoomIndex)) - picMap.Height) Then _
+            Me.mnOffsetY = (moLargeMapBitmap.Height - (mdZoomDeltaY * (kMaxZoomIndex - mnZoomIndex)) - picMap.Height)
 
         ' The drawing buffer is made once at the picture box size and reused for every redraw.
         If moBmpZoom Is Nothing Then
@@ -654,8 +654,8 @@ CleanUp:
         If i_oLargeBitmap Is Nothing Then Return
         ' This centres the window using the same limit DrawMapImage clamps to; the maximum offset
         ' halved.
-        Me.mnOffsetX = (i_oLargeBitmap.Width - (Me.mdZoomDeltaX * (4 - Me.mnZoomIndex)) - Me.picMap.Width) / 2
-        Me.mnOffsetY = (i_oLargeBitmap.Height - (Me.mdZoomDeltaY * (4 - Me.mnZoomIndex)) - Me.picMap.Height) / 2
+        Me.mnOffsetX = (i_oLargeBitmap.Width - (Me.mdZoomDeltaX * (kMaxZoomIndex - Me.mnZoomIndex)) - Me.picMap.Width) / 2
+        Me.mnOffsetY = (i_oLargeBitmap.Height - (Me.mdZoomDeltaY * (kMaxZoomIndex - Me.mnZoomIndex)) - Me.picMap.Height) / 2
     End Sub
 
     Private Sub ResetOffsets()
@@ -665,7 +665,7 @@ CleanUp:
     Private Sub ZoomIn()
         Me.mnZoomIndex += 1
         ' The zoom index stays within 0 to 4, the range the quarter-step arithmetic assumes.
-        If mnZoomIndex > 4 Then mnZoomIndex = 4
+        If mnZoomIndex > kMaxZoomIndex Then mnZoomIndex = kMaxZoomIndex
         ResetOffsets()
         DrawMapImage()
     End Sub

@@ -9,7 +9,7 @@ Partial Public Class GALBERA_Main
     Private Sub UpdateSatPos(ByVal oUpdateSat As UpdateSatellite)
 
         Dim lnActiveCount As Integer = 0
-        Dim SATeLiteCount As Integer
+        Dim lnSatelliteCount As Integer
         Dim lnSNRCount As Integer = 0
         Dim lnFixCount As Integer = 0
 
@@ -20,7 +20,7 @@ Partial Public Class GALBERA_Main
 
         ' The bars show a window of ten satellites starting after mnSatOffset. Slot n shows
         ' element n + mnSatOffset and is filled only when the count reaches n + mnSatOffset.
-        SATeLiteCount = moSatelites.Count
+        lnSatelliteCount = moSatelites.Count
 
         Dim SAT As OpenNETCF.IO.Serial.GPS.Satellite
 
@@ -39,7 +39,7 @@ Partial Public Class GALBERA_Main
         '------------------Now Display what we have.
 
         'Satellate 1
-        If SATeLiteCount >= (1 + mnSatOffset) Then
+        If lnSatelliteCount >= (1 + mnSatOffset) Then
             SAT = CType(moSatelites(1 + mnSatOffset), OpenNETCF.IO.Serial.GPS.Satellite)
 
             lblSatNum1.Text = CStr(SAT.ID)
@@ -62,7 +62,7 @@ Partial Public Class GALBERA_Main
         End If
 
         'Satellate 2
-        If SATeLiteCount >= (2 + mnSatOffset) Then
+        If lnSatelliteCount >= (2 + mnSatOffset) Then
             SAT = CType(moSatelites(2 + mnSatOffset), OpenNETCF.IO.Serial.GPS.Satellite)
 
             lblSatNum2.Text = CStr(SAT.ID)
@@ -81,7 +81,7 @@ Partial Public Class GALBERA_Main
         End If
 
         'Satellate 3
-        If SATeLiteCount >= (3 + mnSatOffset) Then
+        If lnSatelliteCount >= (3 + mnSatOffset) Then
             SAT = CType(moSatelites(3 + mnSatOffset), OpenNETCF.IO.Serial.GPS.Satellite)
 
             lblSatNum3.Text = CStr(SAT.ID)
@@ -100,7 +100,7 @@ Partial Public Class GALBERA_Main
         End If
 
         'Satellate 4
-        If SATeLiteCount >= (4 + mnSatOffset) Then
+        If lnSatelliteCount >= (4 + mnSatOffset) Then
             SAT = CType(moSatelites(4 + mnSatOffset), OpenNETCF.IO.Serial.GPS.Satellite)
 
             lblSatNum4.Text = CStr(SAT.ID)
@@ -119,7 +119,7 @@ Partial Public Class GALBERA_Main
         End If
 
         'Satellate 5
-        If SATeLiteCount >= (5 + mnSatOffset) Then
+        If lnSatelliteCount >= (5 + mnSatOffset) Then
             SAT = CType(moSatelites(5 + mnSatOffset), OpenNETCF.IO.Serial.GPS.Satellite)
 
             lblSatNum5.Text = CStr(SAT.ID)
@@ -138,7 +138,7 @@ Partial Public Class GALBERA_Main
         End If
 
         'Satellate 6
-        If SATeLiteCount >= (6 + mnSatOffset) Then
+        If lnSatelliteCount >= (6 + mnSatOffset) Then
             SAT = CType(moSatelites(6 + mnSatOffset), OpenNETCF.IO.Serial.GPS.Satellite)
 
             lblSatNum6.Text = CStr(SAT.ID)
@@ -157,7 +157,7 @@ Partial Public Class GALBERA_Main
         End If
 
         'Satellate 7
-        If SATeLiteCount >= (7 + mnSatOffset) Then
+        If lnSatelliteCount >= (7 + mnSatOffset) Then
             SAT = CType(moSatelites(7 + mnSatOffset), OpenNETCF.IO.Serial.GPS.Satellite)
 
             lblSatNum7.Text = CStr(SAT.ID)
@@ -176,7 +176,7 @@ Partial Public Class GALBERA_Main
         End If
 
         'Satellate 8
-        If SATeLiteCount >= (8 + mnSatOffset) Then
+        If lnSatelliteCount >= (8 + mnSatOffset) Then
             SAT = CType(moSatelites(8 + mnSatOffset), OpenNETCF.IO.Serial.GPS.Satellite)
 
             lblSatNum8.Text = CStr(SAT.ID)
@@ -195,7 +195,7 @@ Partial Public Class GALBERA_Main
         End If
 
         'Satellate 9
-        If SATeLiteCount >= (9 + mnSatOffset) Then
+        If lnSatelliteCount >= (9 + mnSatOffset) Then
             SAT = CType(moSatelites(9 + mnSatOffset), OpenNETCF.IO.Serial.GPS.Satellite)
 
             lblSatNum9.Text = CStr(SAT.ID)
@@ -214,7 +214,7 @@ Partial Public Class GALBERA_Main
         End If
 
         'Satellate 10
-        If SATeLiteCount >= (10 + mnSatOffset) Then
+        If lnSatelliteCount >= (10 + mnSatOffset) Then
             SAT = CType(moSatelites(10 + mnSatOffset), OpenNETCF.IO.Serial.GPS.Satellite)
 
             lblSatNum10.Text = CStr(SAT.ID)

@@ -29,10 +29,10 @@ Partial Public Class GALBERA_Main
     'Event from GPS thread when its State has Changed
     Private Sub moGPS_GpsCommState(ByVal sender As Object, ByVal e As OpenNETCF.IO.Serial.GPS.GpsCommStateEventArgs) Handles moGPS.GpsCommState
         Select Case e.State
-            Case 3 'States.Closed
+            Case OpenNETCF.IO.Serial.GPS.States.Closed
                 Dim dDelegate = New System.EventHandler(AddressOf GPSStop)
                 If moInvoker IsNot Nothing Then moInvoker.Invoke(dDelegate)
-            Case 4 'States.Closing
+            Case OpenNETCF.IO.Serial.GPS.States.Closing
                 ' If the port closes without GPSStop having been called, cleanup is run on the UI
                 ' thread. Setting Stopped afterwards also releases the wait loop in GPSStop.
                 If menuFormState <> eFormState.eFormState_Stopping Then
@@ -224,9 +224,9 @@ Partial Public Class GALBERA_Main
         Marshal.Copy(Encoding.Unicode.GetBytes(i_sArg), 0, aSA, olen - 2)
         Dim sei As ShellExecuteInfo
         sei = New ShellExecuteInfo
-        sei.cbSize = UInteger.Parse(60)
-        sei.dwHotKey = UInteger.Parse(0)
-        sei.fMask = UInteger.Parse(0)
+        sei.cbSize = 60
+        sei.dwHotKey = 0
+        sei.fMask = 0
         sei.hIcon = IntPtr.Zero
         sei.hInstApp = IntPtr.Zero
         sei.hProcess = IntPtr.Zero

@@ -115,9 +115,9 @@ Partial Public Class GALBERA_Main
     Private mdZoomDeltaY As Double
     ''' <summary>
     ''' The zoom index starts equal to kMaxZoomIndex, so a freshly loaded map begins at the top of
-    ''' the zoom range. Keep both values in step if the range changes.
+    ''' the zoom range.
     ''' </summary>
-    Private mnZoomIndex As Integer = 4
+    Private mnZoomIndex As Integer = kMaxZoomIndex
     Private moBmpZoom As Bitmap
 
 

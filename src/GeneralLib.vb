@@ -125,7 +125,7 @@ Module GeneralLib
 
     Public Sub ColdBoot()
         ' The state is given by name only, with no flags.
-        Dim lsBootType As New String("ResetCold") 'Could be "Hive", "ResetCold" (user prof), "ResetClean" (device type definition registry)
+        Dim lsBootType As String = "ResetCold" 'Could be "Hive", "ResetCold" (user prof), "ResetClean" (device type definition registry)
 
         Dim lacSystemState() As Char = lsBootType.ToCharArray()
 
