@@ -130,8 +130,6 @@ Partial Class GALBERA_Main
         If penuCurrentExportType = GALBERA_Options.eExportType.eExportType_FileKML Then
             Dim oFile As System.IO.TextWriter = Nothing
             Try
-                oFile = Nothing
-
                 ' The closing tags are appended only if ExportDataThread created the file, since
                 ' that is where the opening tags are written.
                 If msExportFile <> "" AndAlso System.IO.File.Exists(msExportFile) Then
@@ -797,10 +795,8 @@ CleanUp:
 
     Public Function BuildGPSSentence(ByVal i_sCommand As String) As String
         'Checksums do not include $ or *
-        Dim sCommand As String
         ' The result has the form "<command>*<two hex digits>" plus a newline.
-        sCommand = i_sCommand & "*" & Me.GetChecksum(i_sCommand) & vbNewLine
-        Return sCommand
+        Return i_sCommand & "*" & Me.GetChecksum(i_sCommand) & vbNewLine
     End Function
 
     Public Function GetChecksum(ByVal sentence As String) As String
