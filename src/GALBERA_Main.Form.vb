@@ -288,8 +288,8 @@ Partial Public Class GALBERA_Main
 
         UpdateSpeedLabel()
 
-        ' Every key registered here must also be unregistered in GALBERA_Main_Closing. Keep the two lists
-        ' the same.
+        ' Every key registered here must also be unregistered in GALBERA_Main_Closing. Keep the two
+        ' lists the same.
         moKeyboard = New Utility.HotKeys()
         moKeyboard.Register(System.Windows.Forms.Keys.Up)
         moKeyboard.Register(System.Windows.Forms.Keys.Down)

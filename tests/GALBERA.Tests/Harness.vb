@@ -73,8 +73,8 @@ Public Class AppHost
         moThread.SetApartmentState(ApartmentState.STA)
         moThread.Start()
         Assert.True(WaitFor(Function() Form IsNot Nothing AndAlso Form.IsHandleCreated))
-        ' GALBERA_Main_Load sets the title and starts tmrLayout, which lays out the form and sets the default
-        ' view once, then turns itself off.
+        ' GALBERA_Main_Load sets the title and starts tmrLayout, which lays out the form and sets the
+        ' default view once, then turns itself off.
         Assert.True(WaitFor(Function() UI(Function() Form.Text <> "" AndAlso Not Form.tmrLayout.Enabled)))
     End Sub
 
